@@ -1,0 +1,8 @@
+Namespace Core.Engineering.Materials
+  Public Interface IMaterial
+
+    Property Specification As String
+
+  End Interface
+
+End Namespace
