@@ -89,12 +89,12 @@ Public NotInheritable Class AppHelper
 	''' </summary>
 	Public Shared Sub Encrypt(ByRef value As String)
 		Dim settings As ConfigurationSettings = GetConfigurationSettings()
-		value = Shenker.Library.Utilities.CryptoUtility.GetSymmetricEncryptionString(value, CryptoUtility.SymmetricEncryptionAlgorithms.TripleData_Encryption, settings.TripleDesKey, settings.TripleDesIV)
+		value = Utilities.Cryptography.GetSymmetricEncryptionString(value, Utilities.Cryptography.SymmetricEncryptionAlgorithms.TripleDES, settings.TripleDesKey, settings.TripleDesIV)
 	End Sub
 
 	Public Shared Sub Decrypt(ByRef value As String)
 		Dim settings As ConfigurationSettings = GetConfigurationSettings()
-		value = Shenker.Library.Utilities.CryptoUtility.GetSymmetricDecryptionString(value, CryptoUtility.SymmetricEncryptionAlgorithms.TripleData_Encryption, settings.TripleDesKey, settings.TripleDesIV)
+		value = Utilities.Cryptography.GetSymmetricDecryptionString(value, Utilities.Cryptography.SymmetricEncryptionAlgorithms.TripleDES, settings.TripleDesKey, settings.TripleDesIV)
 	End Sub
 
 	''' <summary>

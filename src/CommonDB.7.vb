@@ -1,10 +1,10 @@
 Imports System.Data.Common
 Imports LANDAVEL.Apps.Common.Core.Engineering
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
-Imports Zenrono.Library.Auditing
-Imports Zenrono.Library.Data
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Auditing
+Imports Shenker.Library.Data
+Imports Shenker.Library.Utilities
 
 Partial Public Class CommonDB
     Inherits ObjectBase
@@ -89,7 +89,7 @@ Partial Public Class CommonDB
 
         Catch ex As Exception
             ' Add Entry to our Result Entries
-            result.Entries.Add(New Zenrono.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
+            result.Entries.Add(New Shenker.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
         End Try
 
         Return result
@@ -207,7 +207,7 @@ Partial Public Class CommonDB
             ' so the caller gets a result rather than an exception.
             LogError(actionBy, "website.example", String.Empty, "CommonDB.DeleteAssemblies", String.Empty, ex.Message, ex.StackTrace, String.Empty)
             ' Add Entry to our Result Entries
-            result.Entries.Add(New Zenrono.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
+            result.Entries.Add(New Shenker.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
         End Try
 
         Return result
@@ -237,7 +237,7 @@ Partial Public Class CommonDB
             exportStatusCode = Trim(DBUtil.CheckValueForNull(db.GetParameterValue(cmd, "@exportStatusCode"), String.Empty))
         Catch ex As Exception
             ' Add Entry to our Result Entries
-            result.Entries.Add(New Zenrono.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
+            result.Entries.Add(New Shenker.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
         End Try
 
         Return result
@@ -308,7 +308,7 @@ Partial Public Class CommonDB
             tw.Id = TextUtil.ParseInt(DBUtil.CheckValueForNull(db.GetParameterValue(cmd, "@thermowellId"), tw.Id))
         Catch ex As Exception
             ' Add Entry to our Result Entries
-            result.Entries.Add(New Zenrono.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
+            result.Entries.Add(New Shenker.Library.Auditing.ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Exception))
         End Try
 
         Return result

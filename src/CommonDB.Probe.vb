@@ -4,10 +4,10 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Probes.ProbeTypes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Materials
 Imports LANDAVEL.Apps.Common.Core.Engineering
 
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Partial Public Class CommonDB
-    Inherits Zenrono.Library.ObjectBase
+    Inherits Shenker.Library.ObjectBase
 
 #Region "Data feed hydration"
 

@@ -72,7 +72,7 @@ Public Class ConfigurationSettings
 		' The key is salted by appending KeySalt, then hashed with SHA256. The result must
 		' equal KeyHash exactly, so KeyHash has to be stored in the same text form
 		' GetHashString produces. A Nothing key or salt concatenates as an empty string.
-		Return (CryptoUtility.GetHashString(key + _keySalt, CryptoUtility.HashingAlgorithms.SHA256) = _keyHash)
+		Return (Utilities.Cryptography.GetHashString(key + _keySalt, Utilities.Cryptography.HashingAlgorithms.SHA256) = _keyHash)
 	End Function
 
 #End Region

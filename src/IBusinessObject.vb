@@ -1,5 +1,5 @@
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
+Imports Shenker.Library
 
 ''' <summary>
 ''' Represents an object stored in a business entity database.

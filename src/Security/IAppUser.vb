@@ -1,4 +1,4 @@
-Imports Zenrono.Library.Security.Membership
+Imports Shenker.Library.Security.Membership
 
 Namespace Security
   Public Interface IAppUser

@@ -3,8 +3,8 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Telerik.Web.UI
 Imports System.Collections.Generic
-Imports Zenrono.Library.Web.UI
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Web.UI
+Imports Shenker.Library.Utilities
 Imports System.Configuration
 
 Namespace UI
@@ -37,7 +37,7 @@ Namespace UI
             End Get
         End Property
 
-        Public Shadows ReadOnly Property MyApp() As Zenrono.Library.Web.App.ApplicationBase
+        Public Shadows ReadOnly Property MyApp() As Shenker.Library.Web.App.ApplicationBase
             Get
                 Return MyBase.MyApp
             End Get

@@ -1,4 +1,4 @@
-Imports Zenrono.Library.Web.UI
+Imports Shenker.Library.Web.UI
 
 Namespace UI
     ''' <summary>

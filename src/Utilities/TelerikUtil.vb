@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Xml
 Imports LANDAVEL.Apps.Common.UI
 Imports Telerik.Web.UI
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Utilities
 ''' <summary>

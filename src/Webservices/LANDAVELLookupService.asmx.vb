@@ -3,8 +3,8 @@ Imports System.Web.Script.Services
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports LANDAVEL.Apps.Common.Utilities
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 Imports Telerik.Web.UI
 
 Namespace Webservices
@@ -101,7 +101,7 @@ Namespace Webservices
         Dim parms As New List(Of Object)
 
         If (Not String.IsNullOrEmpty(additionalParameters)) Then
-          Dim aParms = Zenrono.Library.Utilities.TextUtil.SplitIntoListOfKeyValuePair(additionalParameters, "|", ":", String.Empty)
+          Dim aParms = Shenker.Library.Utilities.TextUtil.SplitIntoListOfKeyValuePair(additionalParameters, "|", ":", String.Empty)
 
           For Each kvp In aParms
 
@@ -114,7 +114,7 @@ Namespace Webservices
                 convertedValue = Nothing
               ElseIf (Not String.IsNullOrEmpty(kvp.Value)) Then
                 Try
-                  Dim typeConverter = Zenrono.Library.Utilities.ObjectUtil.GetTypeConverter(kvp.Value)
+                  Dim typeConverter = Shenker.Library.Utilities.ObjectUtil.GetTypeConverter(kvp.Value)
                   convertedValue = typeConverter.ConvertFromString(kvp.Key)
                 Catch ex As Exception
                   convertedValue = DBNull.Value
@@ -134,7 +134,7 @@ Namespace Webservices
 #End Region 'End Region
 
         Dim dt = GetLookupData(connectToDatabase, lookupStoredProcName, searchString, userId, parms)
-        Dim list = Zenrono.Library.Utilities.DBUtil.GetDataDictionary(dt, dataValueField)
+        Dim list = Shenker.Library.Utilities.DBUtil.GetDataDictionary(dt, dataValueField)
         itemData = TelerikUtil.GetComboBoxItemData(list, dataTextField)
 
 #Region " Add All Option "

@@ -20,7 +20,7 @@ Namespace Shenker.Library.Auditing
     End Interface
 
     <Serializable>
-    Public Class ActionResultItem : Implements IActionResultItem
+    Partial Public Class ActionResultItem : Implements IActionResultItem
 
         Public Enum ActionStatus
             Success = 0
@@ -83,7 +83,7 @@ Namespace Shenker.Library.Auditing
     End Class
 
     <Serializable>
-    Public Class ActionResult
+    Partial Public Class ActionResult
         Public ReadOnly Property Entries As New ActionResultItemList
 
         ''' <summary>The first failure or warning among the entries; Success when there is none.</summary>

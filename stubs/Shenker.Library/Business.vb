@@ -2,13 +2,13 @@
 Namespace Shenker.Library.Business
 
     <Serializable>
-    Public Class Country : Inherits GenericObject
+    Partial Public Class Country : Inherits GenericObject
         Public Property Abbreviation As String
         Public Property IsUSTerritory As Boolean
     End Class
 
     <Serializable>
-    Public Class StateProvince : Inherits GenericObject
+    Partial Public Class StateProvince : Inherits GenericObject
         Public Enum Countries
             Unknown
             UnitedStates
@@ -35,7 +35,7 @@ Namespace Shenker.Library.Business
     End Interface
 
     <Serializable>
-    Public Class Address : Implements IAddress
+    Partial Public Class Address : Implements IAddress
         Public Property Country As Country = New Country Implements IAddress.Country
         Public Property Line1 As String Implements IAddress.Line1
         Public Property Line2 As String Implements IAddress.Line2
@@ -59,7 +59,7 @@ Namespace Shenker.Library.Business
     End Class
 
     <Serializable>
-    Public Class USAddress : Inherits Address
+    Partial Public Class USAddress : Inherits Address
         Public Property State As StateProvince = New StateProvince
         Public Property ZipCode As USZipcode = New USZipcode(String.Empty)
     End Class
@@ -76,7 +76,7 @@ Namespace Shenker.Library.Business
     End Class
 
     <Serializable>
-    Public Class EmailAddress
+    Partial Public Class EmailAddress
         Public Sub New()
         End Sub
         Public Sub New(name As String, address As String)
@@ -93,7 +93,7 @@ Namespace Shenker.Library.Business
     End Class
 
     <Serializable>
-    Public Class PersonName
+    Partial Public Class PersonName
         Public Property First As String
         Public Property Middle As String
         Public Property Last As String

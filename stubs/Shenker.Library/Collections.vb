@@ -2,7 +2,7 @@
 Namespace Shenker.Library.Collections
 
     <Serializable>
-    Public Class RichList(Of T) : Inherits List(Of T)
+    Partial Public Class RichList(Of T) : Inherits List(Of T)
 
         Public Sub New()
         End Sub

@@ -6,7 +6,7 @@ Namespace Shenker.Library
     End Interface
 
     <Serializable>
-    Public Class ObjectBase
+    Partial Public Class ObjectBase
         Public Sub New()
         End Sub
         Public Sub New(id As String)
@@ -17,7 +17,7 @@ Namespace Shenker.Library
     End Class
 
     <Serializable>
-    Public Class GenericObject : Inherits ObjectBase : Implements IIdentifiable
+    Partial Public Class GenericObject : Inherits ObjectBase : Implements IIdentifiable
 
         Private _customAttributes As New Dictionary(Of Object, Object)
 

@@ -6,7 +6,7 @@ Namespace Shenker.Library.Security.Membership
     End Interface
 
     <Serializable>
-    Public Class UserBase : Inherits GenericObject
+    Partial Public Class UserBase : Inherits GenericObject
         Public Sub New(id As Object)
             MyBase.New(If(id, "").ToString())
         End Sub

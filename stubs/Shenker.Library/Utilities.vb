@@ -5,7 +5,7 @@ Imports System.Text
 
 Namespace Shenker.Library.Utilities
 
-    Public Module TextUtil
+    Partial Public Module TextUtil
 
         Public Const SYMBOL_DEGREES As String = ChrW(176)
         Public Const SYMBOL_SLASHZERO As String = ChrW(216)
@@ -237,7 +237,7 @@ Namespace Shenker.Library.Utilities
 
     End Module
 
-    Public Module DBUtil
+    Partial Public Module DBUtil
 
         ''' <summary>The column's value, or the default for DBNull and for a column the row does not have.</summary>
         Public Function CheckFieldForNull(row As DataRow, column As String, defaultValue As Object) As Object
@@ -310,7 +310,7 @@ Namespace Shenker.Library.Utilities
 
     End Module
 
-    Public Module MathUtil
+    Partial Public Module MathUtil
 
         Private ReadOnly _random As New Random()
 
@@ -360,7 +360,7 @@ Namespace Shenker.Library.Utilities
 
     End Module
 
-    Public Module Helper
+    Partial Public Module Helper
 
         ''' <summary>The enum member named by value (case-insensitive; a member written with a leading "_" matches too), else the default.</summary>
         Public Function ParseEnum(enumType As Type, value As String, defaultValue As Object) As Object
@@ -382,7 +382,7 @@ Namespace Shenker.Library.Utilities
 
     End Module
 
-    Public Module DateUtil
+    Partial Public Module DateUtil
 
         Private ReadOnly _eastern As TimeZoneInfo = FindEastern()
 
@@ -403,7 +403,7 @@ Namespace Shenker.Library.Utilities
 
     End Module
 
-    Public Module ObjectUtil
+    Partial Public Module ObjectUtil
         Public Function GetTypeConverter(typeName As String) As ComponentModel.TypeConverter
             Return ComponentModel.TypeDescriptor.GetConverter(Type.GetType(typeName, True))
         End Function

@@ -1,4 +1,4 @@
-Imports Zenrono.Library
+Imports Shenker.Library
 
 Namespace Core.Account
 

@@ -5,8 +5,8 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Probes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Processes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Thermowells
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
-Imports Zenrono.Library.Utilities
-Imports Zenrono.Library.Utilities.TextUtil
+Imports Shenker.Library.Utilities
+Imports Shenker.Library.Utilities.TextUtil
 
 Namespace Core.Engineering
     ''' <summary>
@@ -318,7 +318,7 @@ Namespace Core.Engineering
 			 ' The material is cast to ObjectBase and its Name is used as the catalog code. A
 			 ' material that is not an ObjectBase throws InvalidCastException, and Nothing throws
 			 ' NullReferenceException.
-			 ad.FittingMaterialCatalogOption = AttachingDeviceProperties.GetFittingMaterialCatalogOptionByCode(CType(pConfig.CustomNippleUnionAssembly.Material, Zenrono.Library.ObjectBase).Name)
+			 ad.FittingMaterialCatalogOption = AttachingDeviceProperties.GetFittingMaterialCatalogOptionByCode(CType(pConfig.CustomNippleUnionAssembly.Material, Shenker.Library.ObjectBase).Name)
 			 ' The catalog code is built by concatenation. A rating whose ToString is "_150" gives
 			 ' "PSI_150", the same code the presets use.
 			 ad.FittingPressureRatingCatalogOption = AttachingDeviceProperties.GetFittingPressureRatingCatalogOptionByCode(EngineeringUtil.UnitStandards.English, "PSI" & pConfig.CustomNippleUnionAssembly.PressureRating.ToString)

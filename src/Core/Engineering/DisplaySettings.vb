@@ -1,5 +1,5 @@
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports Newtonsoft.Json.Linq
 
 Namespace Core.Engineering

@@ -13,8 +13,8 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Web.Hubspot
 Imports LANDAVEL.Apps.Common.Core.Web
 Imports Neodynamic.WebControls.ImageDraw
 
-Imports Zenrono.Library.CoreLibrary
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.CoreLibrary
+Imports Shenker.Library.Utilities
 
 Imports System.ComponentModel
 Imports System.IO

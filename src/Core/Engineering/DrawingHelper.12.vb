@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Web.Hosting
 
-Imports Zenrono.Library
+Imports Shenker.Library
 Imports Neodynamic.WebControls.ImageDraw
 
 Imports LANDAVEL.Apps.Common.Core

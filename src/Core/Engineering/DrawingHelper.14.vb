@@ -9,7 +9,7 @@ Imports System.Drawing
 Imports System.Drawing.Text
 Imports System.Web
 Imports System.Web.Caching
-Imports Zenrono.Library.BrowserPageBase
+Imports Shenker.Library.BrowserPageBase
 Imports System.Collections.Generic.List(Of LANDAVEL.Apps.Common.Core.Engineering.DrawingImageElement)
 Imports LANDAVEL.Apps.Common.Core.Engineering.Library
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors

@@ -7,7 +7,7 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Thermowells
 Imports System.Drawing.Printing
 Imports System.Runtime.CompilerServices
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper

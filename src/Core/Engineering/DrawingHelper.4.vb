@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports Neodynamic.WebControls.ImageDraw
 Imports System.Drawing.Imaging
-Imports Zenrono.Library.Auditing
+Imports Shenker.Library.Auditing
 
 Imports LANDAVEL.Apps.Common.Core.Engineering
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports Neodynamic.WebControls.ImageDraw
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering
 	Partial Public NotInheritable Class DrawingHelper

@@ -1,7 +1,7 @@
-Imports Zenrono.Extras.Exceptions
-Imports Zenrono.Extras
+Imports Shenker.Extras.Exceptions
+Imports Shenker.Extras
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports Neodynamic.WebControls.ImageDraw
 Imports System.IO
 Imports System.Drawing

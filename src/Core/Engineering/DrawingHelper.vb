@@ -11,7 +11,7 @@ Imports DP = System.Drawing.Point
 Imports DS = System.Drawing.Size
 Imports System.Web.UI.WebControls
 Imports Neodynamic.WebControls.ImageDraw
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports Zenrono.Library
+Imports Shenker.Library
 
 Namespace Core.Engineering
   Public Interface IEngineeringObject

@@ -1,10 +1,10 @@
 Imports LANDAVEL.Apps.Common.Core.Account
 Imports LANDAVEL.Apps.Common.Core.Sales
 Imports LANDAVEL.Apps.Common.Security
-Imports Zenrono.Library
-Imports Zenrono.Library.Business
-Imports Zenrono.Library.Collections
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Business
+Imports Shenker.Library.Collections
+Imports Shenker.Library.Utilities
 
 Namespace Core.Member
 

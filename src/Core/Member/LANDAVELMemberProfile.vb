@@ -1,5 +1,5 @@
-Imports Zenrono.Library
-Imports Zenrono.Library.Business
+Imports Shenker.Library
+Imports Shenker.Library.Business
 Imports System.Collections.Generic
 Imports LANDAVEL.Apps.Common.Core.Sales
 

@@ -1,8 +1,8 @@
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Thermowells
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies
     ''' <summary>

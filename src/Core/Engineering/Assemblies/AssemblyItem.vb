@@ -3,8 +3,8 @@ Imports System.Text
 Imports LANDAVEL.Apps
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies
 

@@ -1,4 +1,4 @@
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports Newtonsoft.Json.Linq
 
 

@@ -1,5 +1,5 @@
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports Newtonsoft.Json
 
 

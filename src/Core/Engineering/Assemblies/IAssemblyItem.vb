@@ -1,7 +1,7 @@
 Imports Newtonsoft.Json.Linq
 Imports System.Collections.Generic
-Imports Zenrono.Library
-Imports Zenrono.Library.Specialized.Dimensions
+Imports Shenker.Library
+Imports Shenker.Library.Specialized.Dimensions
 
 Namespace Core.Engineering.Assemblies
   Public Interface IAssemblyItemOld

@@ -1,7 +1,7 @@
 Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies
 Imports LANDAVEL.Apps.Common.Core.Engineering
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies
     ''' <summary>

@@ -1,12 +1,12 @@
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies
 ''' <summary>
 ''' A group keyed by a string id. No constructor sets UserId, so it starts as Nothing.
 ''' </summary>
 Public Class LANDAVELAssemblyGroup
-    Inherits Zenrono.Library.GenericObject
+    Inherits Shenker.Library.GenericObject
     Public Property UserId As String
 
 #Region "Constructors"

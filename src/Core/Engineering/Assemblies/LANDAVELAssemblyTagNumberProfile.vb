@@ -1,8 +1,8 @@
 Imports LANDAVEL.Apps
 Imports Newtonsoft.Json.Linq
 Imports Newtonsoft.Json
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies
 

@@ -1,4 +1,4 @@
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 
 Namespace Core.Engineering.Thermowells

@@ -34,7 +34,7 @@ Namespace Core.Engineering.Thermowells
     ''' displayed text.
     ''' </summary>
     Shared Function GetConnectionTypeString(connectionType As SwiftWellProperties.ConnectionTypes) As String
-      Return Zenrono.Library.Utilities.TextUtil.GetParsedOnTitleCase(connectionType.ToString)
+      Return Shenker.Library.Utilities.TextUtil.GetParsedOnTitleCase(connectionType.ToString)
     End Function
 
     ''' <summary>
@@ -80,7 +80,7 @@ Namespace Core.Engineering.Thermowells
           Case SwiftWellProperties.ConnectionTypes.SocketWeld
             ' The label is built from the enum member name, such as "_3000", so renaming a
             ' ConnectionRatings member changes the text users see.
-            Return Zenrono.Library.Utilities.TextUtil.RightFrom(rating.ToString, "_") + " lb."
+            Return Shenker.Library.Utilities.TextUtil.RightFrom(rating.ToString, "_") + " lb."
 
         End Select
       End If

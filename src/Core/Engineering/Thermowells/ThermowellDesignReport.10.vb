@@ -1,5 +1,5 @@
 Imports LANDAVEL.Apps.Common.Core.Account
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Thermowells
 

@@ -2,13 +2,11 @@ Imports System.Web.UI
 Imports LANDAVEL.Apps.Common.Core.Account
 Imports LANDAVEL.Apps.Common.Core.Engineering.Processes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Thermowells
 Partial Public Class ThermowellDesignReport
     Inherits LANDAVELAccountChild
-
-    Public Const PEAK_OSCILLATING_DRAG_MAGNIFICATION_FACTOR_AT_RESONANCE As Double = 1000
 
 
 #Region "Properties"

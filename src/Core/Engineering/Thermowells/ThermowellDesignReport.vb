@@ -3,7 +3,7 @@ Imports LANDAVEL.Apps.Common.Core.Account
 Imports LANDAVEL.Apps.Common.Core.Engineering.Processes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering.Materials
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Thermowells
 <Serializable()> _

@@ -2,7 +2,7 @@ Imports LANDAVEL.Apps.Common.Security
 
 Namespace Core.Engineering.Thermowells
     Public Class ThermowellDesignSessionActivity
-        Inherits Zenrono.Library.GenericObject
+        Inherits Shenker.Library.GenericObject
 #Region "Private Variables"
         Private _user As AppUser
         Private _activityWhen As Date?

@@ -1,4 +1,4 @@
-Imports Zenrono.Library
+Imports Shenker.Library
 
 Namespace Core.Engineering.Thermowells
 ''' <summary>
@@ -105,7 +105,7 @@ Public Class ThermowellRatingProfile2
                 style = "Green"
 
         End Select
-        Return Zenrono.Library.Utilities.TextUtil.ApplyStyleClass(status.ToString, style)
+        Return Shenker.Library.Utilities.TextUtil.ApplyStyleClass(status.ToString, style)
     End Function
 #End Region
 End Class

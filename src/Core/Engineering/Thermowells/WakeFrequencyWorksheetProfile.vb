@@ -1,5 +1,5 @@
 Imports System.Web.UI
-Imports Zenrono.Library
+Imports Shenker.Library
 
 Namespace Core.Engineering.Thermowells
 ''' <summary>

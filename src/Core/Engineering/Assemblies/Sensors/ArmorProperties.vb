@@ -1,6 +1,6 @@
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies.Sensors
 
@@ -92,9 +92,9 @@ Namespace Core.Engineering.Assemblies.Sensors
         ''' Retrieves a list of ArmorTypes, filtered to those possible for the given leadWireType.  There's no data connection for this object, so it's shared in this class
         ''' </summary>
         ''' <param name="leadWireType"></param>
-        Public Shared Function GetTypesList(displaySettings As DisplaySettings, leadWireType As LeadWireProperties.LeadWireTypes) As List(Of Zenrono.Library.GenericObject)
+        Public Shared Function GetTypesList(displaySettings As DisplaySettings, leadWireType As LeadWireProperties.LeadWireTypes) As List(Of Shenker.Library.GenericObject)
 
-            Dim retList As New List(Of Zenrono.Library.GenericObject)
+            Dim retList As New List(Of Shenker.Library.GenericObject)
 
             Dim addItem As Boolean
             Dim catalogOption As CatalogOptionItem
@@ -119,7 +119,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                 'Add item
                 If addItem Then
                     catalogOption = GetTypeCatalogOption(armorItem, displaySettings)
-                    retList.Add(New Zenrono.Library.GenericObject With {.Id = armorItem.ToString, .Name = catalogOption.Name, .Description = catalogOption.Description})
+                    retList.Add(New Shenker.Library.GenericObject With {.Id = armorItem.ToString, .Name = catalogOption.Name, .Description = catalogOption.Description})
                 End If
 
             Next
@@ -346,7 +346,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             MyBase.FillFromObjectGraph(jObj, keyPrefix)
 
             'Parse Lead Properties
-            ArmorType = Zenrono.Library.Utilities.Helper.ParseEnum(GetType(ArmorTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Type"), ArmorTypes.None)
+            ArmorType = Shenker.Library.Utilities.Helper.ParseEnum(GetType(ArmorTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Type"), ArmorTypes.None)
 
             'If Other : Armor Type
             If (ArmorType <> ArmorTypes.None) Then

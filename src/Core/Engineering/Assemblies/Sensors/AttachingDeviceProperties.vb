@@ -1,10 +1,11 @@
 Imports LANDAVEL.Apps.Common.Core
+Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities.EngineeringUtil
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering
 Imports LANDAVEL.Apps.Common.Core.Engineering.Materials
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library.Utilities
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
+Imports Shenker.Library
 
 Namespace Core.Engineering.Assemblies.Sensors
 

@@ -2,9 +2,9 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Probes.ProbeTypes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
-Imports FormHelper = Zenrono.Library.Utilities.Helper
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
+Imports FormHelper = Shenker.Library.Utilities.Helper
 
 Namespace Core.Engineering.Assemblies.Sensors
 	''' <summary>

@@ -130,7 +130,7 @@ Namespace Core.Engineering.Assemblies.Sensors
     ''' always in English units. The range text is added only when TempRange is non-empty, and an
     ''' unmatched range shows its raw Id.
     ''' </summary>
-    Public Shared Function GetDialDescription(ByVal displaySettings As Common.DisplaySettings, ByVal bm As BimetalProperties) As String
+    Public Shared Function GetDialDescription(ByVal displaySettings As DisplaySettings, ByVal bm As BimetalProperties) As String
       Dim result As New List(Of String)
       result.Add(GetDialStyleObject(bm.DialStyle, bm.Brand).Name)
       result.Add(GetDimensionString_Precise(UnitStandards.English, bm.DialSize))
@@ -1625,7 +1625,7 @@ Namespace Core.Engineering.Assemblies.Sensors
     ''' When the display units are metric, English values follow in parentheses. Every " (Std)" tag
     ''' is removed from the joined text.
     ''' </summary>
-    Public Shared Function GetConstructionDescription(ByVal displaySettings As Common.DisplaySettings, ByVal s As StandardSensor, ByVal noHtml As Boolean) As String
+    Public Shared Function GetConstructionDescription(ByVal displaySettings As DisplaySettings, ByVal s As StandardSensor, ByVal noHtml As Boolean) As String
       Dim bm As BimetalProperties = s.Bimetal
       Dim result As New List(Of String)
 
@@ -1636,7 +1636,7 @@ Namespace Core.Engineering.Assemblies.Sensors
     ''' <summary>
     ''' Joined with "; " in this order: brand line, dial description, then stem length and OD.
     ''' </summary>
-    Public Overrides ReadOnly Property Description(ByVal displaySettings As Common.DisplaySettings) As String
+    Public Overrides ReadOnly Property Description(ByVal displaySettings As DisplaySettings) As String
       Get
         Dim bm As BimetalProperties = Me
         Dim descriptionParts As New List(Of String)

@@ -3,8 +3,8 @@ Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities.EngineeringUtil
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies.Sensors
 

@@ -4,13 +4,14 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Sensors.SanitarySensorCalculator
 Imports LANDAVEL.Apps.Common.Core.Engineering.Services
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports LANDAVEL.Apps.Common.Data
-Imports LANDAVEL.Apps.Common.Data.Core.EngineeringLibrary.SensorTypes
+Imports SensorTypes = LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.ISensor.SensorTypes
+Imports ElementTypes = LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.ISensor.ElementTypes
 
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies.Sensors
 

@@ -1,5 +1,5 @@
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 
 Namespace Core.Engineering.Assemblies.Sensors

@@ -1,4 +1,4 @@
-Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.ColdEndTermination
+Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.ColdEndTermination
 Imports LANDAVEL.Apps.Common.Core.Engineering.Probes.ProbeTypes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports Newtonsoft.Json

@@ -3,8 +3,8 @@ Imports Newtonsoft.Json.Linq
 Imports System.Xml.Serialization
 Imports LANDAVEL.Apps.Common.Core.Engineering.Probes
 Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies.Sensors
 

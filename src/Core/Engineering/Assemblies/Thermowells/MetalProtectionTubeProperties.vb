@@ -1,6 +1,6 @@
 #Region " Imports "
 
-Imports Zenrono
+Imports Shenker
 
 #End Region
 

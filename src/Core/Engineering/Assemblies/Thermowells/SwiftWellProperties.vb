@@ -2,8 +2,8 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Utilities
 Imports LANDAVEL.Apps.Common.Core.Engineering.Processes
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
-Imports Zenrono.Library
-Imports Zenrono.Library.Utilities
+Imports Shenker.Library
+Imports Shenker.Library.Utilities
 
 Namespace Core.Engineering.Assemblies.Thermowells
 

@@ -5,7 +5,7 @@ Namespace Core.Engineering.Substances.Fluids
 
 
     Public Class Water
-        Inherits LANDAVEL.Apps.Common.Core.Engineering.Substances.Fluid
+        Inherits LANDAVEL.Apps.Common.Core.Engineering.Substances.Fluids.Fluid
 
 #Region " Enums "
         Public Enum ThermodynamicRegions As Integer
