@@ -57,9 +57,12 @@ Public Class App
         Dim ar As System.Runtime.Remoting.Messaging.AsyncResult = r
         Dim aDelegate As LogMemberActivity_Delegate = ar.AsyncDelegate
         ' EndInvoke has to be called once for each BeginInvoke to release the call's
-        ' resources. It rethrows, on the pool thread, any exception raised inside
-        ' LogMemberActivity.
-        Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
+        ' resources. It rethrows any exception raised inside LogMemberActivity; unhandled on
+        ' this pool thread that would end the process, so it is caught here.
+        Try
+            Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Public Function LogMemberActivity(ByVal activity As LANDAVELMemberActivity) As ActionResult
@@ -87,7 +90,7 @@ Public Class App
             Else
                 CommonDB.LogError(user, "members-site.example", "LANDAVEL.Apps", "App.UpdateTempItemValue", "B", "Empty Guid", String.Empty, "tempItemGUID[" & tempItemGUID.ToString & "] tempItemValue[" & tempItemValue & "] scope[" & scope & "]")
                 objReturn("Status") = "Error"
-                objReturn("ErroCode") = "B"
+                objReturn("ErrorCode") = "B"
                 objReturn("ErrorMessage") = "Empty GUID"
             End If
 
@@ -110,7 +113,7 @@ Public Class App
                 objReturn("Status") = "Ok"
             Else
                 objReturn("Status") = "Error"
-                objReturn("ErroCode") = "B"
+                objReturn("ErrorCode") = "B"
                 objReturn("ErrorMessage") = rv.Entries.ToStringList("Message")
             End If
         Catch ex As Exception

@@ -100,9 +100,9 @@ Public NotInheritable Class AppHelper
 	''' <summary>
 	''' Depth-first: each control comes before its descendants. ctl itself is excluded.
 	''' </summary>
-	Public Shared Function GetChildControls(ByRef ctl As Web.UI.Control) As List(Of Web.UI.Control)
-		Dim controls As New List(Of Web.UI.Control)
-		For Each c As Web.UI.Control In ctl.Controls
+	Public Shared Function GetChildControls(ByRef ctl As System.Web.UI.Control) As List(Of System.Web.UI.Control)
+		Dim controls As New List(Of System.Web.UI.Control)
+		For Each c As System.Web.UI.Control In ctl.Controls
 			controls.Add(c)
 			controls.AddRange(GetChildControls(c))
 		Next
@@ -117,7 +117,7 @@ Public NotInheritable Class AppHelper
 	''' file is late-bound and must expose FullName and BinaryContent. An existing file is never
 	''' overwritten; an Error entry is added instead.
 	''' </summary>
-	Public Shared Function StoreFileOnDisk(physicalPath As String, ByVal file) As ActionResult
+	Public Shared Function StoreFileOnDisk(physicalPath As String, ByVal file As Object) As ActionResult
 		Dim result As New ActionResult()
 		Try
 			If Not Directory.Exists(physicalPath) Then Directory.CreateDirectory(physicalPath)
@@ -628,7 +628,7 @@ Public NotInheritable Class AppHelper
 	Private Shared Function GetUnionRightThreadOverlap(ByVal sensor As ProbeConfiguration) As Integer
 		If sensor.ProbeType.Family <> ProbeTypes.ProbeType.ProbeTypeFamilies.Bimetal Then
 			Select Case sensor.AttachingDeviceType
-				Case ProbeConfiguration.AttachingDeviceTypes.NippleUnion_4In, ProbeConfiguration.AttachingDeviceTypes.NippleUnion_6In, ProbeConfiguration.AttachingDeviceTypes.NippleUnionNipple_4In
+				Case ProbeConfiguration.AttachingDeviceTypes.NippleUnion_4InSS, ProbeConfiguration.AttachingDeviceTypes.NippleUnion_6InSS, ProbeConfiguration.AttachingDeviceTypes.NippleUnionNipple_4In
 					Return 28
 			End Select
 		End If
@@ -1211,7 +1211,7 @@ Public NotInheritable Class AppHelper
 		' Non-flanged connections show the connection item text without "(Std)". Flanged ones
 		' show the flange size. An MT thread appends the thread length whatever the connection
 		' type.
-		Dim valueProcessCPN As TextElement = CreateTextElement(nidDrawing, "ProcessConnectionSize", If(twConfig.ProcessConnection.Type <> ProcessConnection.ProcessConnectionTypes.Flanged, twConfig.ProcessConnection.Item(String.Empty).Replace("(Std)", String.Empty), twConfig.Flange.SizeString) & If(twConfig.Thread.ThreadType = ThreadProperties.ThreadTypes.MT, "; " & twConfig.GetDimensionString(twConfig.Thread.ThreadLength, 3) & " (TL) ", String.Empty), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, flangeStack.Width, twLabelLineV5.X, labelProcessCPN.Y)
+		Dim valueProcessCPN As TextElement = CreateTextElement(nidDrawing, "ProcessConnectionSize", If(twConfig.ProcessConnection.Type <> ProcessConnection.ProcessConnectionTypes.Flanged, twConfig.ProcessConnection.SizeString(String.Empty).Replace("(Std)", String.Empty), twConfig.Flange.SizeString) & If(twConfig.Thread.ThreadType = ThreadProperties.ThreadTypes.MT, "; " & twConfig.GetDimensionString(twConfig.Thread.ThreadLength, 3) & " (TL) ", String.Empty), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, flangeStack.Width, twLabelLineV5.X, labelProcessCPN.Y)
 
 		If twConfig.ProcessConnection.Type = ProcessConnection.ProcessConnectionTypes.Flanged Then
 			With twConfig.Flange

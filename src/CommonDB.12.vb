@@ -303,9 +303,9 @@ Partial Public Class CommonDB
 
             'swift well
             Dim pipeSchedule As String = "Other"
-            ' The schedule is stored as "Other" when it is None. Otherwise it is the enum member
+            ' The schedule is stored as "Other" when it is Other. Otherwise it is the enum member
             ' name with "SCH" in front of it.
-            If .SwiftWell.ProcessPipe.Schedule <> Material.Schedules.None Then
+            If .SwiftWell.ProcessPipe.Schedule <> Pipe.Schedules.Other Then
                 pipeSchedule = "SCH" & .SwiftWell.ProcessPipe.Schedule.ToString
             End If
 

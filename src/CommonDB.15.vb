@@ -17,6 +17,11 @@ Partial Public Class CommonDB
 #Region "Thermowell Design Projects"
 
     ''' <summary>
+    ''' CustomAttributes key under which each configuration carries its joined drawing tag numbers.
+    ''' </summary>
+    Public Const TagNumbersForDrawingKey As String = "TagNumbersForDrawing"
+
+    ''' <summary>
     ''' retrieves the specified thermowell design project with optional user configurations
     ''' </summary>
     ''' <returns>Thermowell Design Project</returns>

@@ -108,7 +108,7 @@ Partial Public Class CommonDB
                     _p_schedule = "Other"
                     ' A steam entry with no schedule chosen is stored as "Other". Otherwise the
                     ' enum member name gets the prefix "SCH".
-                    If .Pipe.Schedule <> Schedules.NotSet Then
+                    If .Pipe.Schedule <> Pipe.Schedules.Other Then
                         _p_schedule = "SCH" & .Pipe.Schedule.ToString
                     End If
                 End If

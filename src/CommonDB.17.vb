@@ -260,10 +260,10 @@ End Function
                                                           quoteRequestId)
 
                     If Not (ds Is Nothing) Then
-                        ' A request is returned only when exactly one table comes back and it
-                        ' yields exactly one request. Any other shape gives Nothing, not an
+                        ' A request is returned only when the QuoteRequest table comes back and
+                        ' it yields exactly one request. Any other shape gives Nothing, not an
                         ' error.
-                        If ds.Tables.Count = 1 Then
+                        If ds.Tables.Contains("QuoteRequest") Then
                             ' String.Empty turns off the owner check, so a request is returned
                             ' whoever owns it.
                             Dim qrs As RichList(Of ThermowellDesignQuoteRequest) = GetThermowellDesignQuoteRequests(ds, String.Empty)
@@ -340,10 +340,11 @@ End Function
                         Dim currentQuoteRequest As New ThermowellDesignQuoteRequest
                         HydrateThermowellDesignQuoteRequest(currentQuoteRequest, dr)
                         If ds.Tables.Contains("ThermowellDesignConfiguration") Then
-                            ' This runs after hydration, so a separate configuration table
-                            ' takes precedence over configuration fields read from the request
-                            ' row.
-                            currentQuoteRequest.Configuration = GetThermowellDesignConfiguration(ds, userId)
+                            ' This runs after hydration, so the request's own configuration from a
+                            ' separate configuration table takes precedence over configuration
+                            ' fields read from the request row.
+                            Dim config As ThermowellDesignConfiguration = GetThermowellDesignConfigurations(ds, userId).Find(Function(c) c.Id = currentQuoteRequest.Configuration.Id)
+                            If config IsNot Nothing Then currentQuoteRequest.Configuration = config
                         End If
                         qrs.Add(currentQuoteRequest)
                     End If
@@ -362,6 +363,7 @@ End Function
             ' A blank or unrecognised type name maps to RequestTypes.Unknown instead of
             ' throwing.
             .RequestType = CType(Shenker.Library.Utilities.Helper.GetEnumValueFromName(GetType(LANDAVELQuoteRequest.RequestTypes), Trim(DBUtil.CheckFieldForNull(dr, "quoterequesttype", String.Empty)), LANDAVELQuoteRequest.RequestTypes.Unknown), LANDAVELQuoteRequest.RequestTypes)
+            .Status = CType(Shenker.Library.Utilities.Helper.GetEnumValueFromName(GetType(LANDAVELQuoteRequest.RequestStatus), Trim(DBUtil.CheckFieldForNull(dr, "quoterequeststatus", String.Empty)), LANDAVELQuoteRequest.RequestStatus.Received), LANDAVELQuoteRequest.RequestStatus)
             ' Null quantities read as 0.
             .Quantity = CInt(DBUtil.CheckFieldForNull(dr, "quantity", 0))
             .MatchingSensorQuantity = CInt(DBUtil.CheckFieldForNull(dr, "matchingsensorquantity", 0))
@@ -406,8 +408,8 @@ End Function
 
         db.AddInParameter(cmd, "@quoteRequestId", DbType.String, qr.Id)
         db.AddInParameter(cmd, "@userId", DbType.String, qr.UserId)
-        ' Both enums are stored by member name. Reading parses the request type back by name,
-        ' so renaming a member makes existing rows read as Unknown.
+        ' Both enums are stored by member name and parsed back by name, so renaming a member
+        ' makes existing rows read as Unknown or Received.
         db.AddInParameter(cmd, "@requestType", DbType.String, qr.RequestType.ToString)
         db.AddInParameter(cmd, "@status", DbType.String, qr.Status.ToString)
 
@@ -452,6 +454,7 @@ Public Function DeleteQuoteRequests(ByVal requestIds As List(Of String), ByVal p
         Dim db As DataBase = GetDatabase(Databases.Common)
         Dim cmd As DbCommand = db.GetStoredProcCommand("p_deleteQuoteRequests")
         db.AddInParameter(cmd, "@quoteRequestIds", DbType.String, qrIds)
+        db.AddInParameter(cmd, "@permanently", DbType.Boolean, permanently)
         db.AddInParameter(cmd, "@delimiter", DbType.String, "|")
         db.AddInParameter(cmd, "@actionBy", DbType.String, actionBy)
         db.AddOutParameter(cmd, "@Error", DbType.Int32, 4)

@@ -205,13 +205,14 @@ Partial Public Class CommonDB
             Dim db As DataBase = GetDatabase(Databases.Common)
 
             If (db IsNot Nothing) Then
-                Dim ds As DataSet = db.ExecuteDataSet({"Territory"},
-                                                      "p_getSalesTerritories")
+                Dim ds As DataSet = db.ExecuteDataSet({"ResultStats", "Territory", "RepUser"},
+                                                      "p_getSalesTerritories", startIndex, maxRows, sortExpression, filterString)
 
                 If ds IsNot Nothing Then
                     If ds.Tables.Contains("Territory") Then
                         resultset = GetSalesTerritories(ds)
                     End If
+                    If ds.Tables.Contains("ResultStats") Then pg = GetFilteredResultsetStats(ds, "ResultStats")
                 End If
 
             End If
@@ -220,7 +221,7 @@ Partial Public Class CommonDB
             Throw New Exception("Database Error: " & ex.Message)
         End Try
 
-        ' pg is never changed, so both counts passed here are 0.
+        ' Both counts stay 0 when no ResultStats table comes back.
         Return New FilteredResultset(Of LANDAVELSalesTerritory)(pg.First,
                                                            pg.Second,
                                                            resultset)

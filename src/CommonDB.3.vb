@@ -51,8 +51,6 @@ Partial Public Class CommonDB
     End Function
 
     Private Sub HydrateQuoteRequestCart(ByRef qrc As QuoteRequestCart, dr As DataRow)
-        qrc.Id = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "QuoteRequestCartId", String.Empty))
-
         Dim cc As String = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "CartContents", String.Empty))
         If Not String.IsNullOrEmpty(cc) Then
             ' Invalid JSON, or JSON whose top level is not an object, throws here and is not
@@ -60,6 +58,8 @@ Partial Public Class CommonDB
             Dim jobg As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(cc)
             qrc.FillFromObjectGraph(jobg)
         End If
+        ' The database id is set after the JSON, whose own Id may be empty from a first save.
+        qrc.Id = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "QuoteRequestCartId", String.Empty))
 
         ' The stored UserId replaces the value set by the caller.
         qrc.UserId = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "UserId", String.Empty))
@@ -158,6 +158,7 @@ Partial Public Class CommonDB
                     db.AddOutParameter(dbc, "@accessError", DbType.Boolean, True)
 
                     ds = db.ExecuteDataSet(dbc, tableNames)
+                    accessError = Shenker.Library.Utilities.DBUtil.CheckValueForNull(db.GetParameterValue(dbc, "@accessError"), False)
 
                 End If
             End If
@@ -189,14 +190,13 @@ Partial Public Class CommonDB
         Return qr
     End Function
     Private Sub HydrateQuoteRequest(ByRef qr As QuoteRequest, dr As DataRow)
-        qr.Id = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "QuoteRequestId", String.Empty))
-
         qr.UserId = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "UserId", String.Empty))
         Dim rc As String = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "RequestContents", String.Empty))
         If Not String.IsNullOrEmpty(rc) Then
             Dim jobg As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(rc)
             qr.FillFromObjectGraph(jobg)
         End If
+        qr.Id = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "QuoteRequestId", String.Empty))
 
         qr.AssociatedQuoteRequestInfo = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "AssociatedQuoteRequestInfo", String.Empty))
         qr.QuoteNumber = Trim(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "QuoteNumber", String.Empty))

@@ -106,10 +106,10 @@ Partial Public Class CommonDB
             p.Size = _pipesize
             p.OuterDiameter = CType(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "od", 0), Double)
 
-            ' For each Schedules member other than None, the column read is "sch" followed by that
+            ' For each Schedules member other than Other, the column read is "sch" followed by that
             ' member's name. Renaming an enum member changes which column is read.
             For Each s As Engineering.Processes.Pipe.Schedules In [Enum].GetValues(GetType(Engineering.Processes.Pipe.Schedules))
-                If Not s = Engineering.Processes.Pipe.Schedules.None Then
+                If Not s = Engineering.Processes.Pipe.Schedules.Other Then
                     Dim _schedule As Double = CType(Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, "sch" & s.ToString(), 0), Double)
                     ' Null, zero and negative schedule values are left out, so a pipe only lists
                     ' the schedules the row actually has.
@@ -326,6 +326,7 @@ Partial Public Class CommonDB
         db.AddInParameter(sCmd, "@pwdSalt", DbType.String, member.PasswordSalt)
         db.AddInParameter(sCmd, "@firstName", DbType.String, Shenker.Library.Utilities.DBUtil.Encode(member.Info.Name.First))
         db.AddInParameter(sCmd, "@lastName", DbType.String, Shenker.Library.Utilities.DBUtil.Encode(member.Info.Name.Last))
+        db.AddInParameter(sCmd, "@middleInitial", DbType.String, _firstName)
         db.AddInParameter(sCmd, "@email", DbType.String, _email)
         db.AddInParameter(sCmd, "@phone", DbType.String, member.Info.Phone)
 

@@ -263,6 +263,8 @@ Partial Public Class CommonDB : Inherits ObjectBase
             Try
                 db.ExecuteNonQuery(cmd)
             Catch ex As Exception
+                res.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, ex.Message))
+                Return res
             End Try
 
             If DBUtil.ErrorOccured(db.GetParameterValue(cmd, "@Error")) Then
@@ -298,6 +300,8 @@ Partial Public Class CommonDB : Inherits ObjectBase
             Try
                 db.ExecuteNonQuery(cmd)
             Catch ex As Exception
+                res.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, ex.Message))
+                Return res
             End Try
 
             If DBUtil.ErrorOccured(db.GetParameterValue(cmd, "@Error")) Then

@@ -137,6 +137,7 @@ Partial Public Class CommonDB
 
     Public Sub HydrateUserInfo(ByRef ui As AppUserInfo, ByVal dr As DataRow)
 
+        ui.UserId = Trim(CheckFieldForNull(dr, "UserId", String.Empty))
         ' First and last names are decoded here. UpdateUserInfo passes them through Encode
         ' before saving.
         ui.Name.First = Decode(CheckFieldForNull(dr, "firstname", String.Empty))

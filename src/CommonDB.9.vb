@@ -265,8 +265,8 @@ Partial Public Class CommonDB
     Public Function GetThermowellDesignConfigurationsByProject(ByVal projectId As String, ByVal processConnectionType As ProcessConnection.ProcessConnectionTypes, ByVal fullInfo As Boolean) As RichList(Of LANDAVEL.Apps.Common.Core.Engineering.Thermowells.ThermowellDesignConfiguration)
         If Not String.IsNullOrEmpty(projectId) Then
             Dim processConnectionTypeId As String = String.Empty
-            ' Undefined leaves the id empty. Any other value is sent as its enum member name.
-            If Not processConnectionType = ProcessConnection.ProcessConnectionTypes.Undefined Then
+            ' Unknown leaves the id empty. Any other value is sent as its enum member name.
+            If Not processConnectionType = ProcessConnection.ProcessConnectionTypes.Unknown Then
                 processConnectionTypeId = processConnectionType.ToString
             End If
             ' Runs after the enum check, so it sees either the member name or the empty

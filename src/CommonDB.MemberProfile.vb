@@ -404,9 +404,10 @@ Partial Public Class CommonDB
         Try
             db.ExecuteNonQuery(dbCommand)
         Catch ex As Exception
-
+            ar.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, ex.Message))
+            Return ar
         End Try
-        ' The outcome is judged only from the @Error output value.
+        ' Once the call has run, the outcome is judged from the @Error output value.
         If DBUtil.ErrorOccured(db.GetParameterValue(dbCommand, "@Error")) Then
             ' The error entry carries the numeric code the procedure returned.
             ar.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, "ErrorCode=" & db.GetParameterValue(dbCommand, "@Error")))

@@ -110,7 +110,7 @@ Partial Public Class CommonDB
         config.LeadWireArmorTransitionType = CType(Helper.GetEnumValueFromName(GetType(ProbeConfiguration.LeadWireArmorTransitionTypes), Trim(DBUtil.CheckFieldForNull(dr, "leadwire", String.Empty)), ProbeConfiguration.LeadWireArmorTransitionTypes.None), ProbeConfiguration.LeadWireArmorTransitionTypes)
 
         config.Diameter = DBUtil.CheckFieldForNull(dr, "sheathDiameter", 0)
-        config.Length = DBUtil.CheckFieldForNull(dr, "sensorDiameter", 0)
+        config.Length = DBUtil.CheckFieldForNull(dr, "sensorLength", 0)
 
         ' The column is in Celsius. A null yields Double.MaxValue, which is what Second holds in
         ' that case.

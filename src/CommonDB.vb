@@ -13,11 +13,11 @@ Partial Public Class CommonDB
 
 #Region "Helper Functions"
 
-  Public Function RecordExists(db As Databases, table As String, criteriaExpression As String, parameters() As SqlParameter) As Boolean
+  Public Function RecordExists(db As Databases, table As String, criteriaExpression As String, ParamArray parameters() As SqlParameter) As Boolean
     Return Me.RecordExists(GetDatabase(db), table, criteriaExpression, parameters)
   End Function
 
-  Public Function RecordExists(db As DataBase, table As String, criteriaExpression As String, parameters() As SqlParameter) As Boolean
+  Public Function RecordExists(db As DataBase, table As String, criteriaExpression As String, ParamArray parameters() As SqlParameter) As Boolean
     If db Is Nothing Then
       Throw New Exception("Database: cannot be found")
     End If
@@ -148,7 +148,7 @@ Partial Public Class CommonDB
     ' attempts.
     Dim p0 As OleDbParameter = New OleDbParameter("@p0", SqlDbType.NChar)
     p0.Value = GetNewId()
-    While Me.RecordExists(database, tablename, idFieldName & "=" & p0.ParameterName, New OleDbParameter() {p0})
+    While Me.RecordExists(database, tablename, idFieldName & "=?", New OleDbParameter() {p0})
       p0.Value = GetNewId()
     End While
     Return CStr(p0.Value)
@@ -258,7 +258,7 @@ Partial Public Class CommonDB
   Public Function CreateUniqueId_Odbc(database As Databases, tablename As String, idFieldName As String) As String
     Dim p0 As OdbcParameter = New OdbcParameter("@p0", SqlDbType.NChar)
     p0.Value = GetNewId()
-    While Me.RecordExists(database, tablename, idFieldName & "=" & p0.ParameterName, New OdbcParameter() {p0})
+    While Me.RecordExists(database, tablename, idFieldName & "=?", New OdbcParameter() {p0})
       p0.Value = GetNewId()
     End While
     Return CStr(p0.Value)

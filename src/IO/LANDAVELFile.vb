@@ -201,6 +201,7 @@ Namespace IO
 		End Sub
 		Public Sub New(id As String, name As String, path As String)
 			MyBase.New(id, name, path)
+			_path = path
 
 			' CreatedBy and UpdatedBy start as empty objects rather than Nothing, so their members
 			' can be read on a fresh instance.

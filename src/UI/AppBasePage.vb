@@ -116,19 +116,19 @@ Namespace UI
 
         Public ReadOnly Property MyDeletedStoragePath() As String
             Get
-                Return MyFileStorageRootPath & "_deleted\"
+                Return MyFileStorageRootPath & "_deleted" & System.IO.Path.DirectorySeparatorChar
             End Get
         End Property
 
         Public ReadOnly Property MyDrawingsStoragePath() As String
             Get
-                Return MyFileStorageRootPath & "drawings\"
+                Return MyFileStorageRootPath & "drawings" & System.IO.Path.DirectorySeparatorChar
             End Get
         End Property
 
         Public ReadOnly Property MyTempStoragePath() As String
             Get
-                Return MyFileStorageRootPath & "_temp\"
+                Return MyFileStorageRootPath & "_temp" & System.IO.Path.DirectorySeparatorChar
             End Get
         End Property
 
@@ -409,7 +409,7 @@ Namespace UI
             ' The ID comes from the text before the first dot. A dot in a folder name cuts the
             ' path there.
             s = controlName.Split(".")(0)
-            ctl = parent.FindControl(s)
+            ctl = parent.FindControl(FormatControlName(controlName))
 
             If ctl Is Nothing Then
                 Dim uc As UserControl

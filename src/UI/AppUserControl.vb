@@ -13,6 +13,7 @@ Imports Telerik.Web.UI
 Namespace UI
 	Public Class AppUserControl
 		Inherits Shenker.Library.Web.UI.UserControlBase
+		Implements IAppUserControl
 
 		Public Sub New()
 
@@ -54,6 +55,15 @@ Namespace UI
 		End Property
 
 		Private _id As String
+		Public Overrides Property ID As String Implements IAppUserControl.ID
+			Get
+				Return MyBase.ID
+			End Get
+			Set(value As String)
+				MyBase.ID = value
+			End Set
+		End Property
+
 		Public Overridable Sub Initialize()
 
 		End Sub

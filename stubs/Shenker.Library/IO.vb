@@ -15,9 +15,10 @@ Namespace Shenker.Library.IO
         Public Property Path As String
         Public Property BinaryContent As Byte()
         Public Property FileSize As Long
+        ''' <summary>The file's name with its extension, without the folder (callers join it to one).</summary>
         Public ReadOnly Property FullName As String
             Get
-                Return If(String.IsNullOrEmpty(Path), Name, System.IO.Path.Combine(Path, If(Name, "")))
+                Return Name
             End Get
         End Property
         Public ReadOnly Property FileExtension As String

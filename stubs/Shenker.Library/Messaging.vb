@@ -8,7 +8,7 @@ Namespace Shenker.Library.Messaging
         Function Handle() As ActionResult
     End Interface
 
-    ''' <summary>A mail message sent through an SMTP host (port 25 unless the host names one as "host:port"), always with TLS.</summary>
+    ''' <summary>A mail message sent through an SMTP host, on the port of appSetting smtpPort (25 without it), always with TLS.</summary>
     Partial Public Class MailNotification : Inherits GenericObject
         Public Sub New(host As String)
             Me.Host = host
@@ -23,8 +23,9 @@ Namespace Shenker.Library.Messaging
         Public Overridable Function Notify() As ActionResult
             Dim rv As New ActionResult
             Try
-                Dim parts = If(Host, "").Split(":"c)
-                Using client As New SmtpClient(parts(0), If(parts.Length > 1, CInt(parts(1)), 25)) With {.EnableSsl = True}
+                Dim port As Integer = 25
+                Integer.TryParse(System.Configuration.ConfigurationManager.AppSettings("smtpPort"), port)
+                Using client As New SmtpClient(Host, If(port > 0, port, 25)) With {.EnableSsl = True}
                     Using msg As New MailMessage With {.From = New MailAddress(From), .Subject = Subject, .Body = Body, .IsBodyHtml = IsBodyHtml}
                         For Each address In [To]
                             msg.To.Add(address)

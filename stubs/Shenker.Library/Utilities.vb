@@ -255,17 +255,18 @@ Namespace Shenker.Library.Utilities
             Return value
         End Function
 
-        ''' <summary>Text is stored HTML-encoded.</summary>
+        ''' <summary>Text is stored HTML-encoded. WebUtility, not HttpUtility: on Mono HttpUtility's encoder reads the
+        ''' web configuration, which switches ConfigurationManager away from an App.config outside a site.</summary>
         <Extension>
         Public Function Encode(value As String) As String
             If value Is Nothing Then Return Nothing
-            Return HttpUtility.HtmlEncode(value)
+            Return System.Net.WebUtility.HtmlEncode(value)
         End Function
 
         <Extension>
         Public Function Decode(value As String) As String
             If value Is Nothing Then Return Nothing
-            Return HttpUtility.HtmlDecode(value)
+            Return System.Net.WebUtility.HtmlDecode(value)
         End Function
 
         ''' <summary>True for a non-null, non-zero @Error value.</summary>

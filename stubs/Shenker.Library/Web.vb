@@ -1,6 +1,6 @@
 ' Stand-in for Shenker.Library.Web (the in-house framework's web application, cache and page bases).
 Imports System.Configuration
-Imports System.Web.Caching
+Imports System.Runtime.Caching
 
 Namespace Shenker.Library.Web.App
 
@@ -13,41 +13,49 @@ Namespace Shenker.Library.Web.App
                 Return HttpContext.Current
             End Get
         End Property
-        ''' <summary>The application's virtual path, ending with "/".</summary>
+        ''' <summary>The application's virtual path, ending with "/" ("/" outside a request: touching
+        ''' HttpRuntime outside ASP.NET would switch Mono's ConfigurationManager to web.config).</summary>
         Public ReadOnly Property Path As String
             Get
-                Dim p = If(HttpRuntime.AppDomainAppVirtualPath, "/")
+                Dim p = If(HttpContext.Current Is Nothing, "/", HttpContext.Current.Request.ApplicationPath)
                 Return If(p.EndsWith("/"), p, p & "/")
             End Get
         End Property
     End Class
 
-    ''' <summary>Base of the site's Global.asax class.</summary>
+    ''' <summary>Base of the site's Global.asax class; ASP.NET calls its Application_* methods by name.
+    ''' Each logs one line to standard error (the error with the request's last server error).</summary>
     Partial Public Class ApplicationExtension : Inherits HttpApplication
         Public Overridable Sub Application_Start(sender As Object, e As EventArgs)
+            Console.Error.WriteLine("ApplicationExtension.Application_Start")
         End Sub
         Public Overridable Sub Application_Error(sender As Object, e As EventArgs)
+            Dim ex = If(HttpContext.Current Is Nothing, Nothing, HttpContext.Current.Server.GetLastError())
+            Console.Error.WriteLine("ApplicationExtension.Application_Error: " & If(ex Is Nothing, "", ex.Message))
         End Sub
         Public Overridable Sub Application_End(sender As Object, e As EventArgs)
+            Console.Error.WriteLine("ApplicationExtension.Application_End")
         End Sub
     End Class
 
-    ''' <summary>An object built once and kept in the ASP.NET cache under its id.</summary>
+    ''' <summary>An object built once and kept in the process's memory cache (MemoryCache.Default) under its id,
+    ''' with its priority; the same cache inside and outside ASP.NET.</summary>
     Partial Public MustInherit Class CacheStorageResource
         Public Sub New(id As String)
             Me.Id = id
         End Sub
         Public Property Id As String
-        Public Property Priority As CacheItemPriority = CacheItemPriority.Default
+        Public Property Priority As System.Web.Caching.CacheItemPriority = System.Web.Caching.CacheItemPriority.Default
         Public MustOverride Function Build() As Object
         Protected Overridable Sub LogBuild()
         End Sub
         Public Overridable Function Retrieve() As Object
-            Dim item = HttpRuntime.Cache(Id)
+            Dim item = MemoryCache.Default.Get(Id)
             If item Is Nothing Then
                 item = Build()
                 LogBuild()
-                If item IsNot Nothing Then HttpRuntime.Cache.Insert(Id, item, Nothing, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, Priority, Nothing)
+                Dim policy As New CacheItemPolicy With {.Priority = If(Priority = System.Web.Caching.CacheItemPriority.NotRemovable, System.Runtime.Caching.CacheItemPriority.NotRemovable, System.Runtime.Caching.CacheItemPriority.Default)}
+                If item IsNot Nothing Then MemoryCache.Default.Set(Id, item, policy)
             End If
             Return item
         End Function
@@ -125,7 +133,7 @@ Namespace Shenker.Library.Web.UI
         ''' <summary>The application object kept in the cache as "AppConfiguration".</summary>
         Public ReadOnly Property MyApp As Web.App.ApplicationBase
             Get
-                Return TryCast(HttpRuntime.Cache("AppConfiguration"), Web.App.ApplicationBase)
+                Return TryCast(MemoryCache.Default.Get("AppConfiguration"), Web.App.ApplicationBase)
             End Get
         End Property
         Public Overridable Function Allow(action As String, params() As Object) As Boolean

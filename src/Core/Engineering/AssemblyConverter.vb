@@ -43,7 +43,7 @@ Namespace Core.Engineering
 		If tw.ThermowellType Then
 		  Select Case twConfig.ProcessConnection.Type
 			 Case ProcessConnection.ProcessConnectionTypes.Threaded
-				tw.Thread.ThreadType = ParseEnum(GetType(ThreadProperties.ThreadTypes), twConfig.Thread.ThreadType.ToString(), ThreadProperties.ThreadTypes.NPT)
+				tw.Thread.ThreadType = ParseEnum(GetType(Assemblies.Thermowells.ThreadProperties.ThreadTypes), twConfig.Thread.ThreadType.ToString(), Assemblies.Thermowells.ThreadProperties.ThreadTypes.NPT)
 				tw.Thread.IncludeFitting = twConfig.Thread.IncludeFitting
 				tw.Thread.ThreadLength = twConfig.Thread.ThreadLength
 				tw.Thread.FittingLength = twConfig.Thread.FittingLength
@@ -51,13 +51,13 @@ Namespace Core.Engineering
 				tw.Thread.FittingMaterial = twConfig.Thread.FittingMaterial
 			 Case ProcessConnection.ProcessConnectionTypes.Flanged
 				tw.Flange.Size = twConfig.Flange.SizeValue
-				tw.Flange.Facing = ParseEnum(GetType(FlangeProperties.FlangeFacing), twConfig.SanitaryWell.Polish.ToString(), FlangeProperties.FlangeFacing.Other)
+				tw.Flange.Facing = ParseEnum(GetType(Assemblies.Thermowells.FlangeProperties.FlangeFacing), twConfig.Flange.Facing.ToString(), Assemblies.Thermowells.FlangeProperties.FlangeFacing.Other)
 				tw.Flange.PressureRating = twConfig.Flange.RatingValue
 				tw.Flange.Material = twConfig.Flange.Material
 				tw.Flange.FullPenetrationWeld = twConfig.Flange.FullPenetrationWeld
 			 Case ProcessConnection.ProcessConnectionTypes.Sanitary_Capped
 				tw.Sanitary.CapSize = twConfig.SanitaryWell.CapSizeValue
-				tw.Sanitary.CapStyle = ParseEnum(GetType(SanitaryProperties.CapStyles), twConfig.SanitaryWell.CapStyle.ToString(), SanitaryProperties.CapStyles.Other)
+				tw.Sanitary.CapStyle = ParseEnum(GetType(SanitaryProperties.CapStyles), twConfig.SanitaryWell.CapStyle.ToString().Replace("TriClover", "TriClamp"), SanitaryProperties.CapStyles.Other)
 				tw.Sanitary.Polish = ParseEnum(GetType(SanitaryProperties.PolishOptions), twConfig.SanitaryWell.Polish.ToString(), SanitaryProperties.PolishOptions.Highpolish)
 			 Case ProcessConnection.ProcessConnectionTypes.Sanitary_Weld_In
 				tw.Sanitary.Polish = ParseEnum(GetType(SanitaryProperties.PolishOptions), twConfig.SanitaryWell.Polish.ToString(), SanitaryProperties.PolishOptions.Highpolish)
@@ -69,7 +69,7 @@ Namespace Core.Engineering
 		  tw.Material = twConfig.ThermowellMaterial
 		  tw.ProcessConnectionSize = twConfig.ProcessConnection.Size
 		  ' An internal connection name that matches no thread type becomes NPSM.
-		  tw.SensorConnectionType = ParseEnum(GetType(ThreadProperties.ThreadTypes), twConfig.InternalConnectionType.ToString(), ThreadProperties.ThreadTypes.NPSM)
+		  tw.SensorConnectionType = ParseEnum(GetType(Assemblies.Thermowells.ThreadProperties.ThreadTypes), twConfig.InternalConnectionType.ToString(), Assemblies.Thermowells.ThreadProperties.ThreadTypes.NPSM)
 		  tw.BoreSize = twConfig.BoreSize
 		  ' The well's stem length is taken from the unsupported length.
 		  tw.StemLength = twConfig.UnsupportedLength
@@ -140,11 +140,11 @@ Namespace Core.Engineering
 			 If pConfig.Bimetal(Probes.Bimetal.Options.SiliconeFree) Then sensor.SelectedOptions.Add(BimetalProperties.GetOptionCatalogOptionItem(BimetalProperties.Options.SiliconeFree, sensor.Bimetal.Brand))
 		  Case ProbeTypes.ProbeType.ProbeTypeFamilies.RTD
 			 sensor.SensorType = ISensor.SensorTypes.RTD
-			 ' The max-temperature pair is read by position. English processes take Second and
-			 ' label it Fahrenheit; every other standard takes First and labels it Celsius. The
-			 ' pair must keep that order.
-			 sensor.EnvironmentProperties.MaxTempAtTip = If(process.UnitStandard = EngineeringUtil.UnitStandards.English, pConfig.MaxTempAtTip.Second, pConfig.MaxTempAtTip.First)
-			 sensor.EnvironmentProperties.MaxTempAtTipUnits = If(process.UnitStandard = EngineeringUtil.UnitStandards.English, EngineeringUtil.TemperatureUnits.Fahrenheit, EngineeringUtil.TemperatureUnits.Celsius)
+			 ' The max-temperature pair is read by position: First is °F, Second is °C. English
+			 ' processes take First and label it Fahrenheit; every other standard takes Second and
+			 ' labels it Celsius.
+			 sensor.EnvironmentProperties.MaxTempAtTip = If(process.UnitStandard = EngineeringUtil.UnitStandards.English, pConfig.MaxTempAtTip.First, pConfig.MaxTempAtTip.Second)
+			 sensor.EnvironmentProperties.MaxTempAtTipUnits = If(process.UnitStandard = EngineeringUtil.UnitStandards.English, EngineeringUtil.TemperatureUnits.DegF, EngineeringUtil.TemperatureUnits.DegC)
 			 ' A tolerance with no case here leaves RTDType at its default. _P3 maps to the P30
 			 ' type.
 			 Select Case pConfig.RTDTolerance

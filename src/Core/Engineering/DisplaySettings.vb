@@ -36,6 +36,8 @@ Public Class DisplaySettings
             End Set
         End Property
 
+        Public Property IsPDFForm As Boolean
+
         Public ReadOnly Property ObjectGraph() As JObject
             Get
                 Return Me.ObjectGraph(String.Empty)

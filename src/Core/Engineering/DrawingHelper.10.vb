@@ -25,10 +25,6 @@ Imports Telerik.Web.UI
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper
 
-    Private Const FILEPATH_TEMPLATES_FITTINGS As String = "~/common/images/templates_new/fittings/"
-
-    Private Const DRAWING_TUBE_HPADDING As Double = 150
-
     ''' <summary>
     ''' Renders the process fitting assembly as one image from template PNGs. It returns the
     ''' depth-sorted elements, the vertical centerline, the horizontal offset and the dimension line
@@ -65,15 +61,15 @@ Partial Public NotInheritable Class DrawingHelper
 
         ' These are thread overlaps in pixels. Adjacent images are shifted by them so the threads
         ' engage, and each shift is normally matched by the same subtraction from canvasWidth.
-        Dim processNPTSize_Pixels As Integer = scaleFactor * GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetStandardProcessNPTSize)
-        Dim nearestStandardProcessNPTSize_Pixels As Integer = scaleFactor * GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetNearestStandardProcessNPTSizeAbove(s.AttachingDevice))
-        Dim headConnectionSize_Pixels As Integer = scaleFactor * GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize)
+        Dim processNPTSize_Pixels As Integer = GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetStandardProcessNPTSize)
+        Dim nearestStandardProcessNPTSize_Pixels As Integer = GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetNearestStandardProcessNPTSizeAbove(s.AttachingDevice))
+        Dim headConnectionSize_Pixels As Integer = GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize)
         ' The bayonet overlap uses a 1/8 thread for 1/8 NPT fittings and a 1/4 thread for all
         ' other sizes.
-        Dim bayonetCapWidth_Pixels As Integer = scaleFactor * GetThreadOverlap(scaleFactor, If(s.AttachingDevice.ProcessNPTSize = 0.125, 0.125, 0.25))
+        Dim bayonetCapWidth_Pixels As Integer = GetThreadOverlap(scaleFactor, If(s.AttachingDevice.ProcessNPTSize = 0.125, 0.125, 0.25))
         ' Captured before the type is rewritten below, where oil spring-loaded, threaded-retainer
-        ' and bayonet devices become SpringLoaded_Std on the sensor passed in. The bayonet
-        ' clean-up at the end must test the type as configured.
+        ' and bayonet devices are drawn as SpringLoaded_Std. The bayonet clean-up at the end must
+        ' test the type as configured, and the sensor gets it back before returning.
         Dim originalAttachingDeviceType As AttachingDeviceProperties.AttachingDeviceTypes = s.AttachingDevice.AttachingDeviceType
 
         '---------------------------------------
@@ -147,12 +143,12 @@ Partial Public NotInheritable Class DrawingHelper
                 '------------------------------------------------------------
                 ' go through more general case - _X - with normalization to processNPTSize
                 '------------------------------------------------------------
-                Utilities.TextUtil.Replace(catalogPrefix, "_X", "_" & procNPTSize)
+                catalogPrefix = TextUtil.Replace(catalogPrefix, "_X", "_" & procNPTSize)
 
                 '------------------------------------------------------------
                 ' special case - _Z, with normalization to processStdNPTSize
                 '------------------------------------------------------------
-                Utilities.TextUtil.Replace(catalogPrefix, "_Z", "_" & procStdNPTSize)
+                catalogPrefix = TextUtil.Replace(catalogPrefix, "_Z", "_" & procStdNPTSize)
 
 
                 Dim imgFitting As Image = GetImage(catalogPrefix, scaleFactor)
@@ -250,7 +246,7 @@ Partial Public NotInheritable Class DrawingHelper
                         Dim threadAdapterName As String = "TR_M"
                         ' The retainer always overlaps by a 1/4 NPT thread length, whatever the
                         ' process size.
-                        Dim overlap As Integer = scaleFactor * GetThreadOverlap(scaleFactor, 0.25)
+                        Dim overlap As Integer = GetThreadOverlap(scaleFactor, 0.25)
 
                         Dim threadAdapterImageFilename As String = $"{FILEPATH_TEMPLATES_FITTINGS}{threadAdapterName}.png"
                         Dim imgThreadAdapter As Image = GetImage(threadAdapterImageFilename, scaleFactor)
@@ -555,6 +551,8 @@ Partial Public NotInheritable Class DrawingHelper
 
             End If
         End If
+        ' The caller's sensor gets back the type it was configured with.
+        s.AttachingDevice.AttachingDeviceType = originalAttachingDeviceType
 
         '---------------------------------------
         ' depth-sort element list, sum dimensions to canvas and place images

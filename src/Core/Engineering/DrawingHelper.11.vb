@@ -104,7 +104,7 @@ Namespace Core.Engineering
                     sensorInfoText &= ", " & ThermocoupleProperties.GetLimitsOfErrorString(s.BeadedThermocouple.LimitsOfError) & " Limits [ASTM E230-11]"
                     ' Compared as integers, so any value other than WeldedBead reads as twisted
                     ' and welded.
-                    sensorInfoText &= ", " & If(CInt(s.BeadedThermocouple.JunctionType) = CInt(BeadedThermocoupleProperties.JunctionTypeOptions.WeldedBead), "Welded bead", "Twisted and welded bead")
+                    sensorInfoText &= ", " & If(CInt(s.BeadedThermocouple.JunctionType) = CInt(BeadedThermocoupleProperties.JunctionTypes.WeldedBead), "Welded bead", "Twisted and welded bead")
                 Case ISensor.SensorTypes.Bimetal
                     'Bimetal Thermometer
                     sensorInfoText = BimetalProperties.GetBrandString(s.Bimetal) & " Bimetal Thermometer"

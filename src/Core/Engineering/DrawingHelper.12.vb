@@ -60,7 +60,7 @@ Namespace Core.Engineering
             Dim fittingElement As DrawingImageElement = Nothing
             Dim stemElement As DrawingImageElement = Nothing
             Dim tagElement As DrawingImageElement = Nothing
-            Dim overlap As Integer = scaleFactor * GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize)
+            Dim overlap As Integer = GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize)
             Dim overallWidthToColdEnd As Integer = 0
             Dim overallWidthOffset As Integer = 0
             Dim includeLeadWire As Boolean = True
@@ -447,7 +447,7 @@ Namespace Core.Engineering
                     Dim wireCount As Integer = 2
                     If Not leadWireWireElement Is Nothing Then
                         leadWireWidth = leadWireWireElement.Height
-                        wireCount = leadWireWireElement.GetAttribute("WireCount")
+                        wireCount = leadWireWireElement.GetAttribute("WireCount", wireCount)
                     End If
 
                     If armorSpread > 0 Then
@@ -483,7 +483,7 @@ Namespace Core.Engineering
                     If Not s.HasLeadWire And s.SensorType <> ISensor.SensorTypes.BeadedThermocouple Then
                         If Not (leadWireWireElement Is Nothing) Then
                             lwNoArmorSpreadWidth = leadWireWireElement.Width
-                            dimensionLwHorizontalLineLenghtElement = GetDrawingElement_Dimension_Horizontal(d, "LeadWireDimension_4", scaleFactor, lwNoArmorSpreadWidth, True, dimensionLwLength, If(lwNoArmorSpreadWidth = dimensionLElement.X, 0, labelOffsetRight), dimensionLOffsetVertical, If(displaySettings.DimensionUnits = LANDAVEL.Apps.Common.Core.Data.Lists.Lists.Units.Metric, "mm_102", "Inches_4"))
+                            dimensionLwHorizontalLineLenghtElement = GetDrawingElement_Dimension_Horizontal(d, "LeadWireDimension_4", scaleFactor, lwNoArmorSpreadWidth, True, dimensionLwLength, If(lwNoArmorSpreadWidth = dimensionLElement.X, 0, labelOffsetRight), dimensionLOffsetVertical, If(displaySettings.DimensionUnits = Utilities.EngineeringUtil.UnitStandards.Metric, "mm_102", "Inches_4"))
                         End If
                     ElseIf (s.SensorType = ISensor.SensorTypes.BeadedThermocouple) Then
                         If Not leadWireWireElement Is Nothing Then
@@ -492,9 +492,9 @@ Namespace Core.Engineering
                             ' A lead wire length of exactly 3 gets the 3-inch / 76 mm label. Any
                             ' other length gets the 2-inch / 51 mm label.
                             If (s.BeadedThermocouple.LeadWireLength = 3) Then
-                                dimensionLwQualifierString = If(displaySettings.DimensionUnits = LANDAVEL.Apps.Common.Core.Data.Lists.Lists.Units.Metric, "mm_76", "Inches_3")
+                                dimensionLwQualifierString = If(displaySettings.DimensionUnits = Utilities.EngineeringUtil.UnitStandards.Metric, "mm_76", "Inches_3")
                             Else
-                                dimensionLwQualifierString = If(displaySettings.DimensionUnits = LANDAVEL.Apps.Common.Core.Data.Lists.Lists.Units.Metric, "mm_51", "Inches_2")
+                                dimensionLwQualifierString = If(displaySettings.DimensionUnits = Utilities.EngineeringUtil.UnitStandards.Metric, "mm_51", "Inches_2")
                             End If
                             dimensionLwHorizontalLineLenghtElement = GetDrawingElement_Dimension_Horizontal(d, String.Concat("LeadWireDimension_", dimensionLwQualifierString), scaleFactor, lwNoArmorSpreadWidth, True, dimensionLwLength, If(lwNoArmorSpreadWidth = dimensionLElement.X, 0, labelOffsetRight), dimensionLOffsetVertical, dimensionLwQualifierString)
                         End If
@@ -514,7 +514,7 @@ Namespace Core.Engineering
                                             lwNoArmorSpreadWidth = (If(leadWireWireElement Is Nothing, 0, leadWireWireElement.Width)) + (If(flexExtensionElement Is Nothing, 0, flexExtensionElement.Width))
                                             ' This second dimension spans the bare wire plus any
                                             ' flex extension.
-                                            dimensionLwHorizontalLineLenghtElement = GetDrawingElement_Dimension_Horizontal(d, "LeadWireDimension_6", scaleFactor, lwNoArmorSpreadWidth, True, dimensionLwLength, If(bendDepressedLength > 0 Or s.ConfigurationType = StandardSensor.ConfigurationTypes.RemoteMount Or (s.ElementTypeNumber > 1 And s.ColdEndTermination.IsConnector), labelOffsetRight, 0), dimensionLOffsetVertical, If(displaySettings.DimensionUnits = LANDAVEL.Apps.Common.Core.Data.Lists.Lists.Units.Metric, "mm_152", "Inches_6"))
+                                            dimensionLwHorizontalLineLenghtElement = GetDrawingElement_Dimension_Horizontal(d, "LeadWireDimension_6", scaleFactor, lwNoArmorSpreadWidth, True, dimensionLwLength, If(bendDepressedLength > 0 Or s.ConfigurationType = StandardSensor.ConfigurationTypes.RemoteMount Or (s.ElementTypeNumber > 1 And s.ColdEndTermination.IsConnector), labelOffsetRight, 0), dimensionLOffsetVertical, If(displaySettings.DimensionUnits = Utilities.EngineeringUtil.UnitStandards.Metric, "mm_152", "Inches_6"))
                                             dimensionLwHorizontalLineLenghtElement.X = leadWireElement.X
                                         End If
                                     End If

@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Imaging
 Imports System.Drawing.Printing
-Imports System.DrawingExtensions
+Imports System.Drawing
 Imports System.Web
 Imports System.Web.Hosting
 Imports System.Web.HttpServerUtility
@@ -63,7 +63,7 @@ Partial Public NotInheritable Class DrawingHelper
         ' 3/16 is "tip_G_1875.png".
         Dim tipFileName As String = rootFolder & "tip_" & tipTypeString & "_" & diameterString & ".png"
         ' In millimetre mode a separate info image with an "mm" suffix is used.
-        Dim tipInfoFileName As String = rootFolder & "tip_" & tipTypeString & "_" & diameterString & "-info" & If(displaySettings.DimensionUnits = Assemblies.DimensionUnitDatum.mm, "mm", String.Empty) & ".png"
+        Dim tipInfoFileName As String = rootFolder & "tip_" & tipTypeString & "_" & diameterString & "-info" & If(displaySettings.DimensionUnits = Utilities.EngineeringUtil.UnitStandards.Metric, "mm", String.Empty) & ".png"
         Dim stemLineFileName As String = rootFolder & "stem_line_" & diameterString & ".png"
 
         'Stem Drawing first (assume vertical for drawing methods, rotation later)
@@ -74,7 +74,7 @@ Partial Public NotInheritable Class DrawingHelper
         Dim info As New List(Of DrawingImageElement)
 
         If includeMarkup Then
-            If IO.File.Exists(HostingEnvironment.MapPath(tipInfoFileName)) Then stemTipInfo = GetImage(tipInfoFileName, scaleFactor)
+            If System.IO.File.Exists(HostingEnvironment.MapPath(tipInfoFileName)) Then stemTipInfo = GetImage(tipInfoFileName, scaleFactor)
         End If
 
         tipLength = stemTip.Width
@@ -181,7 +181,7 @@ Partial Public NotInheritable Class DrawingHelper
         If includeMarkup Then
             ' stemTipInfo is only loaded when this same file exists, so it is never Nothing inside
             ' this block.
-            If IO.File.Exists(HostingEnvironment.MapPath(tipInfoFileName)) Then
+            If System.IO.File.Exists(HostingEnvironment.MapPath(tipInfoFileName)) Then
                 Dim tipDimensionsElement As DrawingImageElement = CreateImageElement("StemTipMarkupElement", stemTipInfo)
                 ' Keeps the tip markup at a greater depth than the tip itself.
                 tipDimensionsElement.Depth = tipElement.Depth + 100

@@ -23,13 +23,6 @@ Namespace Core.Engineering
 
 	Partial Public NotInheritable Class DrawingHelper
 
-#Region " Constants "
-
-		Private Const DRAWING_TEXT_FONTSIZE_3 As Double = 30
-		Private Const DRAWING_TEXT_FONTSIZE_5 As Double = 24
-
-#End Region
-
 #Region " Private Enums "
 
 		Public Enum ArrowOrientation

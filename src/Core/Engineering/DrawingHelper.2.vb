@@ -24,7 +24,6 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Specification
 
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper
-   Private Const DRAWING_STANDARD_HEIGHT As Double = 2550
 #Region " Element Level Drawings "
 
 #Region " Dimensions "
@@ -219,8 +218,9 @@ Partial Public NotInheritable Class DrawingHelper
          'Horizontal dimension 
          Dim dienLeftArrow As DrawingImageElement = GetDrawingElement_Arrow(nidDrawing, "arrow_left", scaleFactor, ArrowOrientation.Left)
          Dim dienRightArrow As DrawingImageElement = GetDrawingElement_Arrow(nidDrawing, "arrow_right", scaleFactor, ArrowOrientation.Right)
-         ' When length equals the arrow width, the right arrow moves 1 pixel left.
-         dienRightArrow.X += If(length = dienRightArrow.Width, -1, 0)
+         ' The right arrow sits length past the left one; when length equals the arrow width, it
+         ' moves 1 pixel left.
+         dienRightArrow.X += dienLeftArrow.Width + length + If(length = dienRightArrow.Width, -1, 0)
 
          canvasHeight = dienRightArrow.Height
          ' For example, arrows 10 wide each with a length of 50 give a canvas width of 70.
@@ -458,7 +458,7 @@ Partial Public NotInheritable Class DrawingHelper
 
          'final drawing consists of template, inset image and table image(optional)
          Dim imgComplete As Image = Image.FromStream(nidStream)
-         Dim drawing As XImage = XImage.FromGdiPlusImage(imgComplete)
+         Dim drawing As XImage = XImage.FromStream(New MemoryStream(nidStream.ToArray()))
 
          'convert image to final PDF with border and scale
          Dim page As PdfPage = pdf.AddPage()

@@ -12,17 +12,6 @@ Imports Shenker.Library.Utilities
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper
 
-#Region "Globals"
-
-    ''' <summary>
-    ''' 187.5 before scaling.
-    ''' </summary>
-    Private Const DRAWING_DIMENSION_ENDLINE_LENGTH As Double = 2.5 * 75
-
-    Private Const DRAWING_TUBE_HPADDING As Double = 2.0 * 75
-
-#End Region
-
 #Region "Assembly Drawings"
 
     Public Shared Function GetImage_Assembly(scaleFactor As Double,
@@ -48,7 +37,7 @@ Partial Public NotInheritable Class DrawingHelper
         Dim imageScaleFactorW As Double = 1.0
         Dim imageScaleFactorH As Double = 1.0
 
-        Dim ds As New DisplaySettings
+        Dim ds As DisplaySettings = assembly.DisplaySettings
         ds.IsPDFForm = False
         Dim img As Image
         Dim element As DrawingImageElement
@@ -56,11 +45,12 @@ Partial Public NotInheritable Class DrawingHelper
         ' Only these five assembly types draw anything. Any other type saves an empty canvas.
         Select Case assembly.AssemblyType
             Case Assemblies.Assembly.AssemblyTypes.WELL
-                Dim tw As Thermowells.Thermowell = assembly.GetItemByTypeClassName(GetType(Thermowells.Thermowell).ToString)
+                Dim tw As Assemblies.Thermowells.Thermowell = assembly.GetItemByTypeClassName(GetType(Assemblies.Thermowells.Thermowell).ToString)
 
                 img = GetImage_Thermowell(scaleFactor, tw, ds, True, New List(Of DrawingImageElement))
 
                 nMaxImageWidth = img.Width
+                nMaxImageHeight = img.Height
                 If nMaxImageWidth > nMaxImageWidth_Allowed Then
                     ' The fit ratio is rounded to 4 places. Example: allowed 1700 over an image
                     ' 2000 wide gives 0.85.
@@ -74,7 +64,7 @@ Partial Public NotInheritable Class DrawingHelper
                 ' Images only ever shrink to fit. They are never enlarged.
                 If imageScaleFactor < 1 Then
                     scaleFactor = imageScaleFactor
-                    img = DrawingHelper.ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
+                    img = ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
                 End If
 
                 element = DrawingHelper.CreateImageElement(nidDrawing, "Thermowell", img)
@@ -82,11 +72,12 @@ Partial Public NotInheritable Class DrawingHelper
                 element.Y = CInt((canvasRectangle.Height - element.Height) / 2)
 
             Case Assemblies.Assembly.AssemblyTypes.TUBE
-                Dim t As Thermowells.ProtectionTube = assembly.GetItemByTypeClassName(GetType(Thermowells.ProtectionTube).ToString)
+                Dim t As Assemblies.Thermowells.ProtectionTube = assembly.GetItemByTypeClassName(GetType(Assemblies.Thermowells.ProtectionTube).ToString)
 
                 img = GetImage_ProtectionTube(scaleFactor, t, ds, True, New List(Of DrawingImageElement))
 
                 nMaxImageWidth = img.Width
+                nMaxImageHeight = img.Height
                 If nMaxImageWidth > nMaxImageWidth_Allowed Then
                     imageScaleFactorW = Math.Round(nMaxImageWidth_Allowed / nMaxImageWidth, 4)
                     imageScaleFactor = imageScaleFactorW
@@ -97,7 +88,7 @@ Partial Public NotInheritable Class DrawingHelper
                 End If
                 If imageScaleFactor < 1 Then
                     scaleFactor = imageScaleFactor
-                    img = DrawingHelper.ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
+                    img = ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
                 End If
 
                 element = DrawingHelper.CreateImageElement(nidDrawing, "ProtectionTube", img)
@@ -111,6 +102,7 @@ Partial Public NotInheritable Class DrawingHelper
                 img = GetImage_Sensor(scaleFactor, snr, ds, True, 0, New List(Of DrawingImageElement), termVertCenterline)
 
                 nMaxImageWidth = img.Width
+                nMaxImageHeight = img.Height
                 If nMaxImageWidth > nMaxImageWidth_Allowed Then
                     imageScaleFactorW = Math.Round(nMaxImageWidth_Allowed / nMaxImageWidth, 4)
                     imageScaleFactor = imageScaleFactorW
@@ -121,7 +113,7 @@ Partial Public NotInheritable Class DrawingHelper
                 End If
                 If imageScaleFactor < 1 Then
                     scaleFactor = imageScaleFactor
-                    img = DrawingHelper.ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
+                    img = ImageHelper.GetScaledImage(img, scaleFactor, ImageFormat.Png)
                 End If
 
                 element = DrawingHelper.CreateImageElement(nidDrawing, "Sensor", img)
@@ -129,7 +121,7 @@ Partial Public NotInheritable Class DrawingHelper
                 element.Y = CInt((canvasRectangle.Height - element.Height) / 2)
 
             Case Assemblies.Assembly.AssemblyTypes.WELL_SENSOR
-                Dim tw As Thermowells.Thermowell = assembly.GetItemByTypeClassName(GetType(Thermowells.Thermowell).ToString)
+                Dim tw As Assemblies.Thermowells.Thermowell = assembly.GetItemByTypeClassName(GetType(Assemblies.Thermowells.Thermowell).ToString)
                 Dim snr As Sensors.StandardSensor = assembly.GetItemByTypeClassName(GetType(Sensors.StandardSensor).ToString)
 
                 Dim twElements As List(Of DrawingImageElement) = New List(Of DrawingImageElement)
@@ -173,8 +165,8 @@ Partial Public NotInheritable Class DrawingHelper
                 ' Both images shrink by the same ratio so that their relative alignment holds.
                 If imageScaleFactor < 1 Then
                     scaleFactor = imageScaleFactor
-                    snrImage = DrawingHelper.ImageHelper.GetScaledImage(snrImage, scaleFactor, ImageFormat.Png)
-                    twImage = DrawingHelper.ImageHelper.GetScaledImage(twImage, scaleFactor, ImageFormat.Png)
+                    snrImage = ImageHelper.GetScaledImage(snrImage, scaleFactor, ImageFormat.Png)
+                    twImage = ImageHelper.GetScaledImage(twImage, scaleFactor, ImageFormat.Png)
                 End If
 
                 Dim twImageElement As DrawingImageElement = CreateImageElement(nidDrawing, "Thermowell", twImage)
@@ -222,11 +214,11 @@ Partial Public NotInheritable Class DrawingHelper
                 ' The well moves left by its own element X plus 5 * 75, scaled, so that its
                 ' attachment point lands on the chosen sensor anchor.
                 Dim nTWOffset As Integer = CInt(scaleFactor * ((5 * 75) + twElement.X))
-                ' A single-threaded compression fitting on the well aligns with the right edge of
-                ' the sensor fitting, if one was found. Otherwise the well aligns with the stem
-                ' assembly X. And does not short-circuit, so tw.AttachingDevice must exist in
-                ' every case.
-                If tw.AttachingDevice.IsCompressionDesign And tw.AttachingDevice.IsSingleThreaded And fittingWidthPos > 0 Then
+                ' With a single-threaded compression fitting on the sensor, the well aligns with the
+                ' right edge of the sensor fitting, if one was found. Otherwise the well aligns with
+                ' the stem assembly X. And does not short-circuit, so snr.AttachingDevice must exist
+                ' in every case.
+                If snr.AttachingDevice.IsCompressionDesign And snr.AttachingDevice.IsSingleThreaded And fittingWidthPos > 0 Then
                     twImageElement.X = (snrImageElement.X + fittingWidthPos) - nTWOffset
                 Else
                     twImageElement.X = (snrImageElement.X + scaledTermIXPos) - nTWOffset
@@ -234,7 +226,7 @@ Partial Public NotInheritable Class DrawingHelper
 
             Case Assemblies.Assembly.AssemblyTypes.TUBE_SENSOR
 
-                Dim pt As Thermowells.ProtectionTube = assembly.GetItemByTypeClassName(GetType(Thermowells.ProtectionTube).ToString)
+                Dim pt As Assemblies.Thermowells.ProtectionTube = assembly.GetItemByTypeClassName(GetType(Assemblies.Thermowells.ProtectionTube).ToString)
                 Dim snr As Sensors.StandardSensor = assembly.GetItemByTypeClassName(GetType(Sensors.StandardSensor).ToString)
 
                 Dim twElements As List(Of DrawingImageElement) = New List(Of DrawingImageElement)
@@ -244,7 +236,7 @@ Partial Public NotInheritable Class DrawingHelper
                 ' For tubes, the endcap width, the thread overlap and the tube padding are
                 ' subtracted from the tube element width before scaling.
                 Dim nStemOffset As Integer = CInt(scaleFactor * (twElement.Width - (GetProtectionTubeEndcapWidth(1, pt) + _
-                                                                                    GetThreadOverlap(scaleFactor, 0.5) + _
+                                                                                    GetThreadOverlap(1, 0.5) + _
                                                                                     DRAWING_TUBE_HPADDING)))
 
                 Dim yInst As Integer = CInt(yInit / 2)
@@ -273,8 +265,8 @@ Partial Public NotInheritable Class DrawingHelper
 
                 If imageScaleFactor < 1 Then
                     scaleFactor = imageScaleFactor
-                    snrImage = DrawingHelper.ImageHelper.GetScaledImage(snrImage, scaleFactor, ImageFormat.Png)
-                    twImage = DrawingHelper.ImageHelper.GetScaledImage(twImage, scaleFactor, ImageFormat.Png)
+                    snrImage = ImageHelper.GetScaledImage(snrImage, scaleFactor, ImageFormat.Png)
+                    twImage = ImageHelper.GetScaledImage(twImage, scaleFactor, ImageFormat.Png)
                 End If
 
                 Dim twImageElement As DrawingImageElement = CreateImageElement(nidDrawing, "ProtectionTube", twImage)
@@ -323,7 +315,7 @@ Partial Public NotInheritable Class DrawingHelper
                 snrImageElement.X = CInt((canvasRectangle.Width - snrImageElement.Width) / 2)
                 ' The tube moves left by the tube padding, the thread overlap and its own element
                 ' X, all scaled, from the sensor anchor.
-                twImageElement.X = CInt(snrImageElement.X + fittingWidthPos - scaleFactor * (DRAWING_TUBE_HPADDING + GetThreadOverlap(scaleFactor, 0.5) + twElement.X))
+                twImageElement.X = CInt(snrImageElement.X + fittingWidthPos - scaleFactor * (DRAWING_TUBE_HPADDING + GetThreadOverlap(1, 0.5) + twElement.X))
         End Select
 
         'Return the image

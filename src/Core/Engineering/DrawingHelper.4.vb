@@ -9,19 +9,6 @@ Imports LANDAVEL.Apps.Common.Core.Engineering.Assemblies
 Namespace Core.Engineering
     Partial Public NotInheritable Class DrawingHelper
 
-#Region "Constants"
-
-        ''' <summary>
-        ''' These are unscaled font sizes. Each is multiplied by scaleFactor and rounded to Integer
-        ''' before use. At scaleFactor 0.5, size 3 (30) becomes 15, size 4 becomes 14, size 5 (24)
-        ''' becomes 12 and size 8 becomes 8.
-        ''' </summary>
-        Private Const DRAWING_TEXT_FONTSIZE_3 = 0.5 * 60
-        Private Const DRAWING_TEXT_FONTSIZE_5 = 0.4 * 60
-        Private Const DRAWING_TEXT_FONTSIZE_8 As Double = 15
-
-#End Region
-
 #Region "AssemblyDrawing"
 
         ''' <summary>
@@ -219,7 +206,7 @@ Namespace Core.Engineering
 
             ' Image.FromStream needs its stream to stay open for the life of the returned image,
             ' so the stream is not disposed here.
-            Dim stream As New IO.MemoryStream()
+            Dim stream As New System.IO.MemoryStream()
             nidDrawing.Save(stream)
 
             Return Image.FromStream(stream)

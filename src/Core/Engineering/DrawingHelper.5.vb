@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
 Imports LANDAVEL.Apps.Common.Core.Conflicts

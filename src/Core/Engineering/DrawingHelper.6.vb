@@ -374,7 +374,7 @@ Namespace Core.Engineering
 				_labelBox_Flange.X = nextlabelBox_TopX
 				_labelBox_Flange.Y = nextLabelBox_TopY
 
-				Dim _sFlangeString As String = tw.Flange(displaySettings)
+				Dim _sFlangeString As String = tw.Flange.Description(displaySettings)
 
 				Dim _infoBox_Flange As RectangleShapeElement = GetDrawingElement_AssemblyItem_Inset_InfoBox(
 				tempImageDraw, scaleFactor, "ThermowellInset_FlangeInfo",

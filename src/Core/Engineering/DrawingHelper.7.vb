@@ -69,7 +69,7 @@ Namespace Core.Engineering
 
             ' Add Thermowell image to the final image....
             ' -----------------------------------------------------------------
-            lWellElement = CreateImageElement(id, "Thermowell", GetImage(wellThermowellDiscDirectory, scaleFactor))
+            lWellElement = CreateImageElement("Thermowell", GetImage(wellThermowellDiscDirectory, scaleFactor))
             ' Depth values are relative: the plug sits 5 below the well and the markup 100 above
             ' it. Keep these offsets if the well depth changes.
             lWellElement.Depth = 10
@@ -80,7 +80,7 @@ Namespace Core.Engineering
                 ' The markup file is the template name with its .png ending replaced, so tw_ls.png
                 ' becomes tw_ls-info.png, or tw_ls-infomm.png for metric dimensions.
                 Dim wellInfoThermowellDiscDirectory As String = TextUtil.Replace(wellThermowellDiscDirectory, ".png", String.Concat("-info", If(displaySettings.DimensionUnits = EngineeringUtil.UnitStandards.Metric, "mm", String.Empty), ".png"))
-                lInfoElement = CreateImageElement(id, "ThermowellMarkup", GetImage(wellInfoThermowellDiscDirectory, scaleFactor))
+                lInfoElement = CreateImageElement("ThermowellMarkup", GetImage(wellInfoThermowellDiscDirectory, scaleFactor))
                 ' Markup images are kept out of the overall width, so they do not widen the
                 ' drawing.
                 lInfoElement.ExcludeFromOverallWidth = True
@@ -91,8 +91,8 @@ Namespace Core.Engineering
             If well.IncludePlugAndChain Then
                 ' Add Plug and Chain to the final image....
                 ' -----------------------------------------------------------------
-                Dim w0 As Integer = scaleFactor * GetThreadOverlap(scaleFactor, 0.5)
-                lPlugElement = CreateImageElement(id, "Plug", GetImage(wellPlugDisc, scaleFactor))
+                Dim w0 As Integer = GetThreadOverlap(scaleFactor, 0.5)
+                lPlugElement = CreateImageElement("Plug", GetImage(wellPlugDisc, scaleFactor))
                 lPlugElement.Depth = lWellElement.Depth - 5
                 elements.Add(lPlugElement)
                 '
@@ -202,7 +202,7 @@ Namespace Core.Engineering
                         ' Add Tube images to the final image....
                         ' -----------------------------------------------------------------
                         Dim tubeImg As Image = GetImage(protectionTubeCatalogDirectory, scaleFactor)
-                        tubeElement = CreateImageElement(id, "ProtectionTube", tubeImg)
+                        tubeElement = CreateImageElement("ProtectionTube", tubeImg)
                         elements.Add(tubeElement)
 
 
@@ -222,7 +222,7 @@ Namespace Core.Engineering
                         ' Add Tube images to the final image....
                         ' -----------------------------------------------------------------
                         Dim tubeImg As Image = GetImage(protectionTubeCatalogDirectory, scaleFactor)
-                        tubeElement = CreateImageElement(id, "ProtectionTube", tubeImg)
+                        tubeElement = CreateImageElement("ProtectionTube", tubeImg)
                         elements.Add(tubeElement)
 
 
@@ -237,9 +237,9 @@ Namespace Core.Engineering
                         Dim capImg As Image = GetImage(protectionTubeCapDisc, scaleFactor)
                         ' Math.Round rounds halves to even, so 12.5 gives 12. The overlap is cut
                         ' by 10% when markup is drawn.
-                        Dim w0 As Double = Math.Round(scaleFactor * GetThreadOverlap(scaleFactor, 0.5) * If(includeMarkup, 0.9, 1))
+                        Dim w0 As Double = Math.Round(GetThreadOverlap(scaleFactor, 0.5) * If(includeMarkup, 0.9, 1))
 
-                        capElement = CreateImageElement(id, "Cap", capImg)
+                        capElement = CreateImageElement("Cap", capImg)
                         ' Unlike the thermowell, w is only reduced here and gets no positive
                         ' offset afterwards.
                         w = w - (hpad0 + w0)
@@ -264,7 +264,7 @@ Namespace Core.Engineering
                     If includeMarkup Then
                         Dim infoDisc As String = TextUtil.Replace(protectionTubeCatalogDirectory, ".png", String.Concat("-info", If(displaySettings.DimensionUnits = EngineeringUtil.UnitStandards.Metric, "mm", String.Empty), ".png"))
                         Dim infoImg As Image = GetImage(infoDisc, scaleFactor)
-                        infoElement = CreateImageElement(id, "TubeMarkup", GetImage(infoDisc, scaleFactor), tubeInfoLeft, 0)
+                        infoElement = CreateImageElement("TubeMarkup", GetImage(infoDisc, scaleFactor), tubeInfoLeft, 0)
                         infoElement.ExcludeFromOverallWidth = True
                         infoElement.Depth = tubeElement.Depth + 100
                         elements.Add(infoElement)

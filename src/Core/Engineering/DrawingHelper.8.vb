@@ -10,12 +10,6 @@ Imports Shenker.Library.Utilities
 Namespace Core.Engineering
 Partial Public NotInheritable Class DrawingHelper
 
-#Region " CONSTANTS "
-
-	Const FILEPATH_TEMPLATES_HEADS As String = "~/common/images/templates_new/heads/"
-
-#End Region
-
 #Region " BUSINESS "
 
 	''' <summary>
@@ -49,8 +43,8 @@ Partial Public NotInheritable Class DrawingHelper
 		Dim headHPadding As Integer = CInt(scaleFactor * DRAWING_HEAD_HPADDING)
 		' These overlaps are how far threaded parts reach into each other. They are subtracted
 		' from X positions so the parts meet at the threads rather than edge to edge.
-		Dim processThreadOverlap As Integer = CInt(scaleFactor * GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetStandardProcessNPTSize()))
-		Dim headThreadOverlap As Integer = CInt(scaleFactor * GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize))
+		Dim processThreadOverlap As Integer = CInt(GetThreadOverlap(scaleFactor, AttachingDeviceProperties.GetStandardProcessNPTSize()))
+		Dim headThreadOverlap As Integer = CInt(GetThreadOverlap(scaleFactor, s.ColdEndTermination.HeadConnectionSize))
 
 		Dim headOption As CatalogOptionItem = ColdEndTermination.GetHeadCatalogOption(s.ColdEndTermination.Head, s.ColdEndTermination.HeadConnectionSize)
 		Dim headImagePath As String = FILEPATH_TEMPLATES_HEADS
@@ -77,7 +71,6 @@ Partial Public NotInheritable Class DrawingHelper
 				Else
 					headCode = headOption.Code
 				End If
-				headCode = headOption.Code
 		End Select
 
 		' Suffix order is fixed: the chain suffix comes before the tag suffix. For example, code

@@ -6,17 +6,16 @@ Namespace Core.Engineering
   Public Class EngineeringDrawing
     Inherits EngineeringObject
 
-    Private _id As Integer
     ''' <summary>
-    ''' This shadows the base Id. Setting it through an EngineeringDrawing reference changes only
-    ''' _id, and the base Id keeps the constructor value.
+    ''' This shadows the base Id and reads and writes it, so the graph and FillFromObjectGraph see
+    ''' the same value.
     ''' </summary>
     Public Shadows Property Id As Integer
       Get
-        Return _id
+        Return MyBase.Id
       End Get
       Set(ByVal value As Integer)
-        _id = value
+        MyBase.Id = value
       End Set
     End Property
 
@@ -91,7 +90,6 @@ Namespace Core.Engineering
     ''' </summary>
     Public Sub New(ByVal id As Integer)
       MyBase.New(id)
-      _id = id
 
       _file = New LANDAVELFile
       _pages = 1
@@ -121,7 +119,7 @@ Namespace Core.Engineering
         jObj(keyPrefix & "RevisionNumber") = Me.RevisionNumber
 
         ' Info must not be Nothing here, even though its setter accepts Nothing.
-        jObj(keyPrefix & "Info") = Me.Info.ObjectGraph
+        jObj(keyPrefix & "Info") = Me.Info.ObjectGraph(keyPrefix)
 
         Return jObj
       End Get

@@ -36,6 +36,7 @@ Namespace Core.Member
             End Get
             Set(ByVal value As MemberStatus)
                 _status = value
+                MyBase.Status = CType(value, IAppUser.UserStatus)
             End Set
         End Property
 

@@ -15,7 +15,7 @@ Namespace Core.Sales
         Public Enum RequestStatus
             Pending = 0
             Submitted = 1
-            Closed = 1
+            Closed = 2
         End Enum
 
         Private _status As RequestStatus
@@ -220,14 +220,14 @@ Namespace Core.Sales
                 output.Item(keyPrefix & "AssociatedQuoteRequestInfo") = _associatedQuoteRequestInfo
                 output.Item(keyPrefix & "BillAddress") = _billAddress.ObjectGraph(keyPrefix)
                 output.Item(keyPrefix & "ShipAddress") = _shipAddress.ObjectGraph(keyPrefix)
-                output.Item(keyPrefix & "Contact") = _contact(keyPrefix)
+                output.Item(keyPrefix & "Contact") = _contact.ObjectGraph(keyPrefix)
                 output.Item(keyPrefix & "DeliveryTimeframe") = _deliveryTimeframe
-                output.Item(keyPrefix & "DrawingInfo") = _drawingInfo(keyPrefix)
+                output.Item(keyPrefix & "DrawingInfo") = _drawingInfo.ObjectGraph(keyPrefix)
 
                 'items
                 Dim arItems As JArray = New JArray
                 For Each itm As QuoteRequestItem In _items
-                    arItems.Add(itm(keyPrefix))
+                    arItems.Add(itm.ObjectGraph(keyPrefix))
                 Next
                 output.Item(keyPrefix & "Items") = arItems
 
@@ -256,12 +256,12 @@ Namespace Core.Sales
             _associatedId = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssociatedId"))
             _associatedQuoteNumber = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssociatedQuoteNumber", String.Empty))
             _associatedQuoteRequestInfo = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssociatedQuoteRequestInfo", String.Empty))
-            _billAddress.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "BillAddress")))
-            _shipAddress.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "ShipAddress")))
-            _contact.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Contact")))
+            _billAddress.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "BillAddress", (New JObject).ToString)))
+            _shipAddress.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "ShipAddress", (New JObject).ToString)))
+            _contact.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Contact", (New JObject).ToString)))
             _deliveryTimeframe = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "DeliveryTimeframe", String.Empty))
-            ' Defaults to an empty JSON object, so JObject.Parse still gets valid input when the
-            ' DrawingInfo key is absent.
+            ' Each nested object defaults to an empty JSON object, so JObject.Parse still gets
+            ' valid input when its key is absent.
             _drawingInfo.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "DrawingInfo", (New JObject).ToString)))
             ' An absent Items key yields Nothing, and no items are added.
             Dim arItems As JArray = jObj.Item(keyPrefix & "Items")
@@ -407,7 +407,7 @@ Namespace Core.Sales
         End Sub
 
         Public Sub FillFromObjectGraph(jObj As JObject, keyPrefix As String)
-            MyBase.FillFromObjectGraph(jObj)
+            MyBase.FillFromObjectGraph(jObj, keyPrefix)
             _assemblyItemId = [Shenker].Library.Utilities.TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblyItemId"))
             _assemblyId = [Shenker].Library.Utilities.TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblyId"))
             _quantity = [Shenker].Library.Utilities.TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Quantity"))
@@ -580,7 +580,7 @@ Namespace Core.Sales
                 ' The assembly type is stored by name and parsed back with Unknown as the
                 ' fallback.
                 output.Item(keyPrefix & "AssemblyType") = _assemblyType.ToString
-                output.Item(keyPrefix & "AssemblySettings") = AssemblySettings.ObjectGraph
+                output.Item(keyPrefix & "AssemblySettings") = AssemblySettings.ObjectGraph(keyPrefix)
 
                 'items
                 Dim arItems As JArray = New JArray

@@ -190,7 +190,7 @@ Namespace Core.Sales
 
         Public ReadOnly Property Description As String
             Get
-                Return _assemblyItem(_assemblySettings.Display)
+                Return _assemblyItem.Description(_assemblySettings.Display)
             End Get
         End Property
 
@@ -210,7 +210,7 @@ Namespace Core.Sales
                 JObj.Remove(keyPrefix & "UserId")
 
                 JObj.Item(keyPrefix & "QuoteRequestId") = _quoteRequestId
-                JObj.Item(keyPrefix & "AssemblySettings") = _assemblySettings(keyPrefix)
+                JObj.Item(keyPrefix & "AssemblySettings") = _assemblySettings.ObjectGraph(keyPrefix)
                 JObj.Item(keyPrefix & "PartNumber") = _partNumber
                 JObj.Item(keyPrefix & "CatalogPartNumber") = CatalogPartNumber
                 JObj.Item(keyPrefix & "Description") = Description
@@ -226,10 +226,10 @@ Namespace Core.Sales
             Me.FillFromObjectGraph(jObj, String.Empty)
         End Sub
         Public Overloads Sub FillFromObjectGraph(ByVal jObj As JObject, ByVal keyPrefix As String)
-            MyBase.FillFromObjectGraph(jObj)
+            MyBase.FillFromObjectGraph(jObj, keyPrefix)
 
             _quoteRequestId = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "QuoteRequestId"))
-            _assemblySettings.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblySettings", New JObject().ToString)))
+            _assemblySettings.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblySettings", New JObject().ToString)), keyPrefix)
             _partNumber = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "PartNumber")
             _quantity = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Quantity"))
             Notes = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Notes")

@@ -103,7 +103,7 @@ Namespace Core.Sales
                 Dim jAssemblies As New JArray
                 For Each cartAssembly In Me._assemblies
                     ' Each assembly's entry is built with the same key prefix as the cart.
-                    jAssemblies.Add(cartAssembly(keyPrefix))
+                    jAssemblies.Add(cartAssembly.ObjectGraph(keyPrefix))
                 Next
                 jobj($"{keyPrefix}Assemblies") = jAssemblies
 
@@ -166,8 +166,8 @@ Namespace Core.Sales
         Public Sub New(ByVal id As String, ByVal name As String)
             MyBase.New(id, name)
 
-            ' Only the assembly list is created here.
             Me._assemblies = New List(Of QuoteRequestCartAssembly)
+            Me._items = New List(Of QuoteRequestCartItem)
         End Sub
 
 #End Region

@@ -153,7 +153,7 @@ Namespace Core.Engineering.Assemblies
         End Function
 
         ''' <summary>
-        ''' Keyed by each item's Item(True) text. Dictionary.Add throws if two tagged items give the
+        ''' Keyed by each item's TypeName(True) text. Dictionary.Add throws if two tagged items give the
         ''' same key. Items with no tag numbers are left out.
         ''' </summary>
         Public ReadOnly Property TagNumbers As Dictionary(Of String, List(Of String))
@@ -162,7 +162,7 @@ Namespace Core.Engineering.Assemblies
                 With Me
                     For Each obj In ._items
                         If obj.TaggingProperties.TagNumbers.Count > 0 Then
-                            tags.Add(obj.Item(True), obj.TaggingProperties.TagNumbers)
+                            tags.Add(obj.TypeName(True), obj.TaggingProperties.TagNumbers)
                         End If
                     Next
                 End With
@@ -176,7 +176,7 @@ Namespace Core.Engineering.Assemblies
         End Property
         ''' <summary>
         ''' With labels, each group is preceded by its key prefixed with "{LBL}". For example, key
-        ''' "W1" with tags A and B gives "{LBL}W1", "A", "B".
+        ''' "Thermowell" with tags A and B gives "{LBL}Thermowell", "A", "B".
         ''' </summary>
         Public ReadOnly Property TagNumbersList(includeLabels As Boolean) As List(Of String)
             Get
@@ -323,7 +323,7 @@ Namespace Core.Engineering.Assemblies
         Public Overrides Sub FillFromObjectGraph(jObj As Newtonsoft.Json.Linq.JObject, keyPrefix As String)
             MyBase.FillFromObjectGraph(jObj, keyPrefix)
             With Me
-                ._assemblyType = Utilities.Helper.ParseEnum(GetType(AssemblyTypes), _
+                ._assemblyType = Helper.ParseEnum(GetType(AssemblyTypes), _
                                              AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblyType"), _
                                              AssemblyTypes.Unknown)
                 ._currentRevision = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "CurrentRevision"))

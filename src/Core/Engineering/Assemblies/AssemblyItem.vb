@@ -62,7 +62,7 @@ Namespace Core.Engineering.Assemblies
         ''' </summary>
         Public Overridable ReadOnly Property TypeName(ByVal shortForm As Boolean) As String Implements IAssemblyItem.TypeName
             Get
-                Return Utilities.TextUtil.RightFromLast(Me.GetType.ToString, ".")
+                Return TextUtil.RightFromLast(Me.GetType.ToString, ".")
             End Get
         End Property
         Public Overridable ReadOnly Property CanBeDrawn As Boolean Implements IAssemblyItem.CanBeDrawn
@@ -315,7 +315,7 @@ Namespace Core.Engineering.Assemblies
                 Next
                 Return list
             Catch ex As Exception
-                Return String.Empty
+                Return New JArray
             End Try
         End Function
 #End Region

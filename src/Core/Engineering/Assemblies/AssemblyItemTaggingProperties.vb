@@ -54,7 +54,7 @@ Namespace Core.Engineering.Assemblies
         End Property
 
         Public Shared Function GetTagTypesList(taggingCategory As TaggingCategories) As List(Of GenericObject)
-            Dim tagTypes As New List(Of GenericObject)
+            Dim tagTypesList As New List(Of GenericObject)
             Dim _tagType As String = String.Empty
             ' Enum.GetValues returns members in ascending value order, so the list always starts
             ' with None and ends with Other.
@@ -62,10 +62,10 @@ Namespace Core.Engineering.Assemblies
                 If e = TagTypes.None Or e = TagTypes.Other Or e.ToString().ToLower().StartsWith(taggingCategory.ToString().ToLower()) Then
                     ' Id holds the enum member name. That is the same text the object graph saves
                     ' and parses back.
-                    tagTypes.Add(New GenericObject() With {.Id = e.ToString(), .Name = GetTagTypeString(e, "Unknown")})
+                    tagTypesList.Add(New GenericObject() With {.Id = e.ToString(), .Name = GetTagTypeString(e, "Unknown")})
                 End If
             Next
-            Return tagTypes
+            Return tagTypesList
         End Function
 
         Public Shared Function GetTagTypeString(tagType As TagTypes, unknown As String) As String

@@ -35,16 +35,12 @@ Namespace Core.Engineering.Assemblies
       End Get
     End Property
 
-    ''' <summary>
-    ''' Display(keyPrefix) goes through the default indexed property of DisplaySettings, not through
-    ''' the Display property alone.
-    ''' </summary>
     Public ReadOnly Property ObjectGraph(ByVal keyPrefix As String) As JObject
       Get
         Dim jObj As New JObject()
 
         ' AssemblySettings Class
-        jObj(keyPrefix & "Display") = Display(keyPrefix)
+        jObj(keyPrefix & "Display") = Display.ObjectGraph(keyPrefix)
 
         Return jObj
       End Get

@@ -70,7 +70,7 @@ Namespace Core.Engineering.Assemblies
             End Get
         End Property
 
-        Public ReadOnly Property XCodeDetails(delimiter As String) As String
+        Default Public ReadOnly Property XCodeDetails(delimiter As String) As String
             Get
                 Dim _xCodeDetails As New List(Of String)
                 For Each optionItem As CatalogOptionItem In _items

@@ -139,7 +139,8 @@ Namespace Core.Engineering.Assemblies
       ' gives "X".
       Dim capSizeInches As Double = RoundedInchesValue(capSize)
 
-      If GetStandardCapSizes(EngineeringUtil.UnitStandards.English).ContainsKey(capSizeInches) Then
+      ' 3/4 and 1-1/2 are listed under the 1/2 and 1 entries, so they count as standard too.
+      If GetStandardCapSizes(EngineeringUtil.UnitStandards.English).ContainsKey(capSizeInches) OrElse capSizeInches = 0.75 OrElse capSizeInches = 1.5 Then
         Select Case capSizeInches
           Case 0.5, 0.75
             Return "05"    ' 1/2 (or 3/4)

@@ -132,6 +132,15 @@ Namespace Core.Engineering.Probes
             Welded = 50
 
             CustomNippleUnion = 100
+
+            ' Brass and 1/16" nipple-union devices (the legacy sheet in AppHelper draws no union for them)
+            Nipple_Union_Nipple_SS_1_16In = 101
+            Nipple_Union_Nipple_Brass_1_16In
+            Nipple_Union_2_8in_Brass
+            Nipple_Union_2_4in_Brass
+            Nipple_Union_2_2in_Brass
+            Nipple_Union_3_4in_Brass
+            Nipple_Union_1in_Brass
         End Enum
         Private _attachingDeviceType As AttachingDeviceTypes
         Public Property AttachingDeviceType As AttachingDeviceTypes
@@ -724,7 +733,7 @@ Namespace Core.Engineering.Probes
                 Case AttachingDeviceTypes.Welded : Return False
                 Case AttachingDeviceTypes.CustomNippleUnion
                     Select Case customDesignType
-                        Case CustomNippleUnionAssembly.Types.NippleUnion, CustomNippleUnionAssembly.Types.NippleUnionCompression, CustomNippleUnionAssembly.Types.NippleUnionThreaded : Return True
+                        Case CustomNippleUnionAssembly.Types.NippleUnion, CustomNippleUnionAssembly.Types.NippleUnionCompression, CustomNippleUnionAssembly.Types.NippleUnionNipple : Return True
                     End Select
                     Return False
             End Select
@@ -1801,7 +1810,7 @@ Namespace Core.Engineering.Probes
                     End If
                 End If
                 '9
-                result.Add("9", GetProcessNPTCatalogSymbol(_processNPTSize))
+                result.Add("9", GetProcessNPTCatalogSymbol(ProcessNPTSize))
                 '10
                 Dim lwat = GetLeadWireArmorTransitionCatalogSymbolsForCatalogOptions(_leadWireArmorTransitionType)
                 ' The lwat above uses the bracketed form "3[36]", where part numbers use "3-36".
@@ -1933,7 +1942,7 @@ Namespace Core.Engineering.Probes
                     End If
                 End If
                 '9
-                result.Add("9", GetProcessNPTCatalogSymbol(_processNPTSize))
+                result.Add("9", GetProcessNPTCatalogSymbol(ProcessNPTSize))
                 '10
                 Dim lwat = GetLeadWireArmorTransitionCatalogSymbolsForCatalogOptions(_leadWireArmorTransitionType)
                 Dim lwatDescs = GetLeadWireArmorTransitionCatalogSymbolDescriptions(Me)
@@ -2094,8 +2103,8 @@ Namespace Core.Engineering.Probes
         End Function
 
         ''' <summary>
-        ''' The getter reports 0.5 when nothing is set. ProcessNPTSizeString and GetCatalogOptions
-        ''' read the field directly, so an unset size shows there as the unknown text and as X.
+        ''' The getter reports 0.5 when nothing is set. ProcessNPTSizeString reads the field
+        ''' directly, so an unset size shows there as the unknown text.
         ''' </summary>
         Private _processNPTSize As Double
         Public Property ProcessNPTSize As Double
@@ -2123,7 +2132,7 @@ Namespace Core.Engineering.Probes
                     Next
                 End If
                 If _processNPTSize > 0 Then
-                    Return GetDimensionString(DisplayUnitStandard, _processNPTSize)
+                    Return Utilities.EngineeringUtil.GetDimensionString(DisplayUnitStandard, _processNPTSize)
                 End If
                 Return unknown
             End Get
@@ -2132,10 +2141,10 @@ Namespace Core.Engineering.Probes
         Public ReadOnly Property StandardProcessNPTSizes() As Dictionary(Of String, Double)
             Get
                 Dim result = New Dictionary(Of String, Double)
-                result.Add(GetDimensionString(DisplayUnitStandard, 0.125), 0.125)
-                result.Add(GetDimensionString(DisplayUnitStandard, 0.25), 0.25)
-                result.Add(GetDimensionString(DisplayUnitStandard, 0.5) & " (Std)", 0.5)
-                result.Add(GetDimensionString(DisplayUnitStandard, 0.75), 0.75)
+                result.Add(Utilities.EngineeringUtil.GetDimensionString(DisplayUnitStandard, 0.125), 0.125)
+                result.Add(Utilities.EngineeringUtil.GetDimensionString(DisplayUnitStandard, 0.25), 0.25)
+                result.Add(Utilities.EngineeringUtil.GetDimensionString(DisplayUnitStandard, 0.5) & " (Std)", 0.5)
+                result.Add(Utilities.EngineeringUtil.GetDimensionString(DisplayUnitStandard, 0.75), 0.75)
                 Return result
             End Get
         End Property

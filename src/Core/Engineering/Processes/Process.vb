@@ -72,7 +72,7 @@ Namespace Core.Engineering.Processes
             Get
                 Dim fluidName As String = String.Empty
 
-                If _fluid IsNot Nothing AndAlso Not String.IsNullOrEmpty(_fluid.Name) Then fluidName = _fluid.Name
+                If _fluid IsNot Nothing AndAlso Not String.IsNullOrEmpty(CType(_fluid, ObjectBase).Name) Then fluidName = CType(_fluid, ObjectBase).Name
 
                 If shortForm Then
                     Return fluidName

@@ -57,6 +57,8 @@ Public Class FlangeProperties
         RingJointType = 3
         VanStone = 4
         VanStone_Lapping = 5
+        Stepped_1_4_Inch = 6
+        Stepped_1_2_Inch = 7
     End Enum
 
 

@@ -41,13 +41,13 @@ Namespace Core.Engineering.Thermowells
             End Select
         End Function
 
-        Private _userId As String
+        ' Kept in BusinessObject's store, which its ObjectGraph writes and reads.
         Public Property UserId As String Implements IMemberChild.UserId
             Get
-                Return Me._userId
+                Return MyBase.UserId
             End Get
             Set(ByVal value As String)
-                Me._userId = value
+                MyBase.UserId = value
             End Set
         End Property
         Private _groupId As String
@@ -251,33 +251,33 @@ Namespace Core.Engineering.Thermowells
 
         ''' <summary>
         ''' Builds one combined table for all four connection types, in the same order as
-        ''' AllReports. Reports whose process fluid is None add no rows.
+        ''' AllReports. Reports without a process (empty process Id) add no rows.
         ''' </summary>
         Public Function GetDataTable_InTools(ByRef result As Shenker.Library.Auditing.ActionResult) As DataTable
             Dim returnDataTable As DataTable = ThermowellDesignReport.CreateDataTable_InTools
             For Each report In ThreadedReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     For Each tagNumber In report.ThermowellConfiguration.TagNumberProfile.TagNumberObjects
                         report.AddDataRow_InTools(returnDataTable, tagNumber)
                     Next
                 End If
             Next
             For Each report In FlangedReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     For Each tagNumber In report.ThermowellConfiguration.TagNumberProfile.TagNumberObjects
                         report.AddDataRow_InTools(returnDataTable, tagNumber)
                     Next
                 End If
             Next
             For Each report In SocketWeldReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     For Each tagNumber In report.ThermowellConfiguration.TagNumberProfile.TagNumberObjects
                         report.AddDataRow_InTools(returnDataTable, tagNumber)
                     Next
                 End If
             Next
             For Each report In WeldInReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     For Each tagNumber In report.ThermowellConfiguration.TagNumberProfile.TagNumberObjects
                         report.AddDataRow_InTools(returnDataTable, tagNumber)
                     Next
@@ -302,22 +302,22 @@ Namespace Core.Engineering.Thermowells
             returnValue.Append(ThermowellDesignReport.GetCSVExportHeader_InTools)
 
             For Each report In Me.ThreadedReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     returnValue.Append(TextUtil.RenderNewLine(TextUtil.RenderAsTypes.Text) + report.GetCSVExportLine_InTools)
                 End If
             Next
             For Each report In Me.FlangedReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     returnValue.Append(TextUtil.RenderNewLine(TextUtil.RenderAsTypes.Text) + report.GetCSVExportLine_InTools)
                 End If
             Next
             For Each report In Me.SocketWeldReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     returnValue.Append(TextUtil.RenderNewLine(TextUtil.RenderAsTypes.Text) + report.GetCSVExportLine_InTools)
                 End If
             Next
             For Each report In Me.WeldInReports
-                If report.ProcessConfiguration.ProcessFluid <> EngineeringUtil.ProcessFluids.None Then
+                If Not String.IsNullOrEmpty(report.ProcessConfiguration.Id) Then
                     returnValue.Append(TextUtil.RenderNewLine(TextUtil.RenderAsTypes.Text) + report.GetCSVExportLine_InTools)
                 End If
             Next

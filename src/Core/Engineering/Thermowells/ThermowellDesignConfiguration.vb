@@ -25,13 +25,13 @@ Namespace Core.Engineering.Thermowells
             NPT
         End Enum
 
-        Private _userId As String
+        ' Kept in BusinessObject's store, which its ObjectGraph writes and reads.
         Public Property UserId() As String Implements IMemberChild.UserId
             Get
-                Return _userId
+                Return MyBase.UserId
             End Get
             Set(ByVal Value As String)
-                _userId = Value
+                MyBase.UserId = Value
             End Set
         End Property
         Private _assemblyId As String
@@ -2288,7 +2288,7 @@ Namespace Core.Engineering.Thermowells
         End Property
         Public ReadOnly Property HasMatchingSensorConfigurationSpecified_Complete As Boolean
             Get
-                Return _matchingSensorConfiguration.ProbeType.Family <> SensorTypes.Unspecified
+                Return _matchingSensorConfiguration.ProbeType.Family <> Probes.ProbeTypes.ProbeType.ProbeTypeFamilies.Unknown
             End Get
         End Property
         Private _noSensor As Boolean

@@ -15,9 +15,8 @@ Namespace Core.Engineering.Thermowells
 #Region "Exports"
         ''' <summary>
         ''' Builds one comma-joined line whose meaning depends on field position. The process and
-        ''' sensor blocks are left out entirely when their Id is empty, so every later column moves
-        ''' left. The rating blocks instead write empty fields when an entry is missing, so their
-        ''' width stays fixed.
+        ''' sensor blocks, like the rating blocks, write empty fields when their Id is empty, so the
+        ''' line always has as many fields as GetCSVExportHeader_InTools.
         ''' </summary>
         Public Function GetCSVExportLine_InTools() As String
 
@@ -67,6 +66,8 @@ Namespace Core.Engineering.Thermowells
                 rtn.Add(velocity)
                 rtn.Add(viscosityValue)
                 rtn.Add(viscosity)
+            Else
+                rtn.AddRange(Enumerable.Repeat(String.Empty, 15))
             End If
 
             ' sensor
@@ -229,6 +230,8 @@ Namespace Core.Engineering.Thermowells
                 rtn.Add(ColdEndTermination.GetEnclosureClassString(coldEndType))
                 rtn.Add(ColdEndTermination.GetExplosionProofCertificationString(coldEndType))
 
+            Else
+                rtn.AddRange(Enumerable.Repeat(String.Empty, 41))
             End If
 
             Dim cONNECTION As String = ProcessConnection.GetTypeString(ThermowellConfiguration.ProcessConnection.Type)
@@ -352,6 +355,7 @@ Namespace Core.Engineering.Thermowells
             rtn.Add("in")
             rtn.Add(stepFillet)
             rtn.Add("in")
+            rtn.Add(If(String.IsNullOrEmpty(stepFillet), "N/A", stepFillet & " in"))
             rtn.Add(String.Empty)
             ' The surface finish text is constant. Chr(181) is the micro sign.
             rtn.Add($"0.81 {Chr(181)}m (32 {Chr(181)}in) Ra or better")

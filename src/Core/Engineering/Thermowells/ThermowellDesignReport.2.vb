@@ -58,6 +58,9 @@ Partial Public Class ThermowellDesignReport
             Dim velocity As New Pair
             If _process IsNot Nothing Then
                 Dim velocitykgm3 = _process.FluidVelocity
+                ' A process entered as a flow rate, with no velocity, gets its velocity from the flow
+                ' through the pipe bore, in the process's own units.
+                If velocitykgm3 <= 0 AndAlso _process.EnterAsFlow AndAlso _process.FlowRate > 0 AndAlso _process.Pipe.InnerRadius > 0 Then velocitykgm3 = ProcessConfiguration.GetVelocityFromFlowRate(_process, _process.FlowRate)
 
                 If _process.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
                     velocity.First = EngineeringUtil.ConvertLength(velocitykgm3, EngineeringUtil.LengthUnits.Meter, EngineeringUtil.LengthUnits.Foot)

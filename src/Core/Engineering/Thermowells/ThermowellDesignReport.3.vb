@@ -326,16 +326,18 @@ Partial Public Class ThermowellDesignReport
     End Sub
 
     ''' <summary>
-    ''' Only two exact tip diameters pick a column of coefficients, First or Second. Any other
-    ''' diameter, even one off by a rounding error, gives 0 for every coefficient, so y1, y2 and
-    ''' alpha all become 0.
+    ''' Only two tip diameters, 0.875 and 0.5 inch (rounded to 4 places), pick a column of
+    ''' coefficients, First or Second. Any other diameter gives 0 for every coefficient, so y1, y2
+    ''' and alpha all become 0. The table is filled here when the shank became Step after
+    ''' BuildDefaultParameters ran.
     ''' </summary>
     Private Function Cf(index As Integer) As Double
+        If _cF.Count = 0 Then BuildStepShankCorrelationParameters()
         Dim coefficient As Pair = _cF(index)
-        Select Case TipDiameter.First
-            Case 0.07291666666666667
+        Select Case Math.Round(TipDiameter.First * 12, 4)
+            Case 0.875
                 Return coefficient.First
-            Case 0.041666666666666664
+            Case 0.5
                 Return coefficient.Second
             Case Else
                 Return 0

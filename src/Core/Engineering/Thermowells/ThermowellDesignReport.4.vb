@@ -200,6 +200,8 @@ Partial Public Class ThermowellDesignReport
                     Dim i As Double
                     Dim _break_out As Boolean = False
                     test_report.ProcessConfiguration.FluidVelocity = 0.0    'IMPORTANT
+                    ' The search sets velocities itself, so the copy's flow rate must not stand in.
+                    test_report.ProcessConfiguration.EnterAsFlow = False
 
                     'IF CURRENT VELOCITY IS LESS THAN MIN FLUID VELOCITY THEN TEST FOR VELOCITIES IN +0.1 INCREMENTS UP TO 40 FT/S
                     If theoretical_max_fluid_velocity < min_fluid_velocity Then
@@ -296,16 +298,19 @@ Partial Public Class ThermowellDesignReport
         End Get
     End Property
     ''' <summary>
-    ''' Any single failing element fails the whole design. An empty profile passes.
+    ''' Any single failing element fails the whole design. Otherwise any element that cannot be
+    ''' determined makes it Unknown. An empty profile passes.
     ''' </summary>
     Public ReadOnly Property OverallStatus As ThermowellRatingProfileElement.StatusTypes
         Get
+            Dim result = ThermowellRatingProfileElement.StatusTypes.Pass
             For Each profile_element In ThermowellRatingProfile.ProfileElements.Values
                 If profile_element.Status = ThermowellRatingProfileElement.StatusTypes.Fail Then
                     Return ThermowellRatingProfileElement.StatusTypes.Fail
                 End If
+                If profile_element.Status = ThermowellRatingProfileElement.StatusTypes.Unknown Then result = ThermowellRatingProfileElement.StatusTypes.Unknown
             Next
-            Return ThermowellRatingProfileElement.StatusTypes.Pass
+            Return result
         End Get
     End Property
     ''' <summary>
@@ -359,20 +364,22 @@ Partial Public Class ThermowellDesignReport
     End Property
     ''' <summary>
     ''' Keys are matched exactly and case-sensitively against the profile keys. A Nothing list is
-    ''' handled only by the String variant below.
+    ''' handled only by the String variant below. Fail wins, then Unknown, as in OverallStatus.
     ''' </summary>
     Public ReadOnly Property OverallStatusMinusRatings(excludeRatings As List(Of String)) As ThermowellRatingProfileElement.StatusTypes
         Get
+            Dim result = ThermowellRatingProfileElement.StatusTypes.Pass
             For Each kv In Me.ThermowellRatingProfile.ProfileElements
                 If Not excludeRatings.Contains(kv.Key) Then
 
                     If kv.Value.Status = ThermowellRatingProfileElement.StatusTypes.Fail Then
                         Return ThermowellRatingProfileElement.StatusTypes.Fail
                     End If
+                    If kv.Value.Status = ThermowellRatingProfileElement.StatusTypes.Unknown Then result = ThermowellRatingProfileElement.StatusTypes.Unknown
 
                 End If
             Next
-            Return ThermowellRatingProfileElement.StatusTypes.Pass
+            Return result
         End Get
     End Property
     Public ReadOnly Property OverallStatusMinusRatingsString(excludeRatings As List(Of String)) As String
@@ -482,14 +489,14 @@ Partial Public Class ThermowellDesignReport
             Dim note_list As New List(Of String)
 
             ' The >= checks mirror the strict < in CyclicStressStatus, so every failing location
-            ' gets a note. Metric notes use the Second values and Imperial the First. Any other
+            ' gets a note. Metric notes use the Second values and English the First. Any other
             ' unit standard adds no note.
             If PeakCombinedOscillatingStressAtRoot.First >= AllowableStress.First Then
                 Select Case OutputUnits
                     Case EngineeringUtil.UnitStandards.Metric
                         note_list.Add("Peak Oscillating Stress at Root (" & Math.Round(PeakCombinedOscillatingStressAtRoot.Second, 3) & " MPa) is greater than allowable stress (" & Math.Round(AllowableStress.Second, 3) & " MPa).")
 
-                    Case EngineeringUtil.UnitStandards.Imperial
+                    Case EngineeringUtil.UnitStandards.English
                         note_list.Add("Peak Oscillating Stress at Root (" & Math.Round(PeakCombinedOscillatingStressAtRoot.First, 3) & " psi) is greater than allowable stress (" & Math.Round(AllowableStress.First, 3) & " psi).")
                 End Select
             End If
@@ -499,7 +506,7 @@ Partial Public Class ThermowellDesignReport
                     Case EngineeringUtil.UnitStandards.Metric
                         note_list.Add("Peak Oscillating Stress at Step (" & Math.Round(PeakCombinedOscillatingStressAtStep.Second, 3) & " MPa) is greater than allowable stress (" & Math.Round(AllowableStress.Second, 3) & " MPa).")
 
-                    Case EngineeringUtil.UnitStandards.Imperial
+                    Case EngineeringUtil.UnitStandards.English
                         note_list.Add("Peak Oscillating Stress at Step (" & Math.Round(PeakCombinedOscillatingStressAtStep.First, 3) & " psi) is greater than allowable stress (" & Math.Round(AllowableStress.First, 3) & " psi).")
                 End Select
             End If

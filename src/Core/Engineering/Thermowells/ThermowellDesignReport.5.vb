@@ -31,7 +31,7 @@ Partial Public Class ThermowellDesignReport
             Select Case _thermowell.ShankStyle
                 Case ThermowellDesignConfiguration.ShankStyleTypes._Step
                     Select Case OutputUnits
-                        Case EngineeringUtil.UnitStandards.usCustomary
+                        Case EngineeringUtil.UnitStandards.Metric
                             ' Reaching the allowable stress exactly is enough to add a note (>=).
                             If VonMisesCriteriaStressAtRoot_SteadyState.Second >= psi.Second Then
                                 result.Add("Von Mises Criteria Stress (Steady State) at Root (" & Math.Round(VonMisesCriteriaStressAtRoot_SteadyState.Second, 3) & " MPa) is greater than allowable stress (" & Math.Round(psi.Second, 3) & " MPa).")
@@ -49,7 +49,7 @@ Partial Public Class ThermowellDesignReport
                     End Select
                 Case Else
                     Select Case OutputUnits
-                        Case EngineeringUtil.UnitStandards.usCustomary
+                        Case EngineeringUtil.UnitStandards.Metric
                             If VonMisesCriteriaStressAtRoot_SteadyState.Second >= psi.Second Then
                                 result.Add("Von Mises Criteria Stress (Steady State) at Root (" & Math.Round(VonMisesCriteriaStressAtRoot_SteadyState.Second, 6) & " MPa) is greater than allowable stress (" & Math.Round(psi.Second, 3) & " MPa).")
                             End If
@@ -119,11 +119,12 @@ Partial Public Class ThermowellDesignReport
 
             ' Same thresholds as PressureLimitStatus, so a note appears exactly when that property
             ' returns Fail. The comparison always uses First; OutputUnits only picks which member
-            ' is printed.
+            ' is printed. Reading the rating first sets _flangeIsLowestPressureRating.
+            Dim rating As Pair = PressureRatingOfThermowell
             If _flangeIsLowestPressureRating Then
                 If ProcessPressure.First > PressureRatingOfThermowell.First Then
                     Select Case OutputUnits
-                        Case EngineeringUtil.UnitStandards.usCustomary
+                        Case EngineeringUtil.UnitStandards.Metric
                             result.Add("Process Pressure (" & Math.Round(ProcessPressure.Second, 3) & " MPa) is greater than the pressure rating of the configured thermowell (" & Math.Round(PressureRatingOfThermowell.Second, 3) & " MPa).")
                         Case Else
                             result.Add("Process Pressure (" & Math.Round(ProcessPressure.First, 3) & " psi) is greater than the pressure rating of the configured thermowell (" & Math.Round(PressureRatingOfThermowell.First, 3) & " psi).")
@@ -132,7 +133,7 @@ Partial Public Class ThermowellDesignReport
             Else
                 If ProcessPressure.First >= PressureRatingOfThermowell.First Then
                     Select Case OutputUnits
-                        Case EngineeringUtil.UnitStandards.usCustomary
+                        Case EngineeringUtil.UnitStandards.Metric
                             result.Add("Process Pressure (" & Math.Round(ProcessPressure.Second, 3) & " MPa) is greater than or equal to the pressure rating of the configured thermowell (" & Math.Round(PressureRatingOfThermowell.Second, 3) & " MPa).")
                         Case Else
                             result.Add("Process Pressure (" & Math.Round(ProcessPressure.First, 3) & " psi) is greater than or equal to the pressure rating of the configured thermowell (" & Math.Round(PressureRatingOfThermowell.First, 3) & " psi).")

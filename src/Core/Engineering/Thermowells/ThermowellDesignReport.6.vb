@@ -21,9 +21,11 @@ Namespace Core.Engineering.Thermowells
 #Region "Public Properties"
 
         Public Function DeepCopy() As ThermowellDesignReport
-            ' MemberwiseClone copies field references, so the copy shares _cF and the Pair fields
-            ' with this instance. Only the two configurations are replaced with deep copies.
+            ' MemberwiseClone copies field references, so the copy shares the Pair fields with
+            ' this instance. It gets its own _cF, which assigning the configurations below refills,
+            ' and the two configurations are replaced with deep copies.
             Dim c As ThermowellDesignReport = DirectCast(Me.MemberwiseClone(), ThermowellDesignReport)
+            c._cF = New List(Of Pair)
             If (Not _thermowell Is Nothing) Then c.ThermowellConfiguration = CType(ThermowellConfiguration.DeepCopy, ThermowellDesignConfiguration)
             If (Not _process Is Nothing) Then c.ProcessConfiguration = CType(ProcessConfiguration.DeepCopy, ProcessConfiguration)
             Return c
@@ -240,10 +242,10 @@ Namespace Core.Engineering.Thermowells
                             ' Rounding to 6 places keeps floating-point noise in the ratio from
                             ' crossing a limit it sits on.
                             Dim bdRatio As Double = Math.Round(GetRatio("B/A"), 6)
-                            ' Exact floating-point match on the tip diameter in inches. Only tips
-                            ' of exactly 0.5 or 0.875 inch get a B/A limit, and every other step
+                            ' Match on the tip diameter in inches rounded to 4 places, as Cf does.
+                            ' Only tips of 0.5 or 0.875 inch get a B/A limit, and every other step
                             ' tip skips this check.
-                            Select Case (TipDiameter.First * 12)
+                            Select Case Math.Round(TipDiameter.First * 12, 4)
                                 Case (0.5)
                                     'round some bullshit
                                     If (bdRatio < 0.5R) Then Return ThermowellRatingProfileElement.StatusTypes.Fail
@@ -323,7 +325,7 @@ Namespace Core.Engineering.Thermowells
 
                         If (RootDiameter.First > 0) Then
                             Dim bdRatio As Double = Math.Round(GetRatio("B/A"), 6)
-                            Select Case (TipDiameter.First * 12)
+                            Select Case Math.Round(TipDiameter.First * 12, 4)
                                 Case (0.5)
                                     'round some bullshit
                                     If (bdRatio < 0.5R) Then

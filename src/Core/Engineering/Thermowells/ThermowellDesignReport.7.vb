@@ -36,7 +36,7 @@ Namespace Core.Engineering.Thermowells
                 ' all of them must be set before this call.
                 sb.Append("Temperature: " & Me.ProcessTemperature.First & " Deg F" + TextUtil.RenderNewLine)
                 sb.Append("Pressure: " & Me.ProcessPressure.First & " psi" + TextUtil.RenderNewLine)
-                sb.Append("Fluid Velosity: " & Me.ProcessFluidVelocity.First & " ft/s" + TextUtil.RenderNewLine)
+                sb.Append("Fluid Velocity: " & Me.ProcessFluidVelocity.First & " ft/s" + TextUtil.RenderNewLine)
                 sb.Append("Fluid Density: " & Me.ProcessFluidDensity.First & " lb/ft^3" + TextUtil.RenderNewLine)
 
                 sb.Append("Root Diameter: " & Me.RootDiameter.First & " ft" + TextUtil.RenderNewLine)
@@ -63,7 +63,7 @@ Namespace Core.Engineering.Thermowells
                 ' branches, and the frequencies are always in Hz.
                 sb.Append("Reynolds #: " & Me.ReynoldsNumber & TextUtil.RenderNewLine)
                 sb.Append("Strouhal #: " & Me.StrouhalNumber & TextUtil.RenderNewLine)
-                sb.Append("Scrouton #: " & Me.ScrutonNumber & TextUtil.RenderNewLine)
+                sb.Append("Scruton #: " & Me.ScrutonNumber & TextUtil.RenderNewLine)
 
                 ' The ratio is looked up by this key in both branches. It has no unit, so a single
                 ' call serves both.
@@ -159,7 +159,7 @@ Namespace Core.Engineering.Thermowells
                 ' and viscosity is labeled cP rather than lb-s/ft^2.
                 sb.Append("Temperature: " & Me.ProcessTemperature.Second & " Deg C" + TextUtil.RenderNewLine)
                 sb.Append("Pressure: " & Me.ProcessPressure.Second & " MPa" + TextUtil.RenderNewLine)
-                sb.Append("Fluid Velosity: " & Me.ProcessFluidVelocity.Second & " m/s" + TextUtil.RenderNewLine)
+                sb.Append("Fluid Velocity: " & Me.ProcessFluidVelocity.Second & " m/s" + TextUtil.RenderNewLine)
                 sb.Append("Fluid Density: " & Me.ProcessFluidDensity.Second & " kg/m^3" + TextUtil.RenderNewLine)
                 sb.Append("Fluid Viscosity: " & Me.ProcessFluidViscosity.Second & " cP" + TextUtil.RenderNewLine)
 
@@ -174,16 +174,14 @@ Namespace Core.Engineering.Thermowells
 
                 sb.Append("Mass per unit length: " & Me.MassPerUnitLength.Second & " kg/m" + TextUtil.RenderNewLine)
                 sb.Append("Modulus @ operating Temp: " & Me.ModulusAtOperatingTemperature.Second & " MPa" + TextUtil.RenderNewLine)
-                ' This label keeps psi while the other pressure-type values in this branch say
-                ' MPa. Check Second's actual unit before changing either the label or the value.
-                sb.Append("Modulus Ref: " & Me.ModulusReference.Second & " psi" + TextUtil.RenderNewLine)
+                sb.Append("Modulus Ref: " & Me.ModulusReference.Second & " MPa" + TextUtil.RenderNewLine)
 
                 sb.Append("MAWS @ operating Temp: " & Me.MAWSAtOperatingTemperature.Second & " MPa" + TextUtil.RenderNewLine)
                 sb.Append("Fatigue Limit: " & Me.FatigueLimit.Second & " MPa" + TextUtil.RenderNewLine)
 
                 sb.Append("Reynolds#: " & Me.ReynoldsNumber & TextUtil.RenderNewLine)
                 sb.Append("Strouhal #: " & Me.StrouhalNumber & TextUtil.RenderNewLine)
-                sb.Append("Scrouton #: " & Me.ScrutonNumber & TextUtil.RenderNewLine)
+                sb.Append("Scruton #: " & Me.ScrutonNumber & TextUtil.RenderNewLine)
 
                 sb.Append("d/B: " & Me.GetRatio("d/B") & TextUtil.RenderNewLine)
 
@@ -199,8 +197,8 @@ Namespace Core.Engineering.Thermowells
                 sb.Append("Peak Oscillating Drag Force Per Unit Area: " & Me.PeakOscillatingDragForcePerUnitArea.Second & " MPa" + TextUtil.RenderNewLine)
                 sb.Append("Peak Oscillating Drag Stress (Root): " & Me.PeakOscillatingDragStressAtRoot.Second & " MPa" + TextUtil.RenderNewLine)
                 sb.Append("Peak Oscillating Drag Stress (Step): " & Me.PeakOscillatingDragStressAtStep.Second & " MPa" + TextUtil.RenderNewLine)
-                sb.Append("Peak Combined Drag Stress (Root): " & Me.PeakCombinedOscillatingStressAtRoot.Second & " MPa" + TextUtil.RenderNewLine)
-                sb.Append("Peak Combined Drag Stress (Step): " & Me.PeakCombinedOscillatingStressAtStep.Second & " MPa" + TextUtil.RenderNewLine)
+                sb.Append("Peak Combined Oscillating Stress (Root): " & Me.PeakCombinedOscillatingStressAtRoot.Second & " MPa" + TextUtil.RenderNewLine)
+                sb.Append("Peak Combined Oscillating Stress (Step): " & Me.PeakCombinedOscillatingStressAtStep.Second & " MPa" + TextUtil.RenderNewLine)
                 sb.Append("Stress Concentration (Root): " & Me.STRESS_CONCENTRATION_FACTOR_ROOT & TextUtil.RenderNewLine)
                 sb.Append("Stress Concentration (Step): " & Me.STRESS_CONCENTRATION_FACTOR_STEP & TextUtil.RenderNewLine)
                 sb.Append("Inline Resonance Frequency: " & Me.InlineResonanceFrequency & " Hz" + TextUtil.RenderNewLine)

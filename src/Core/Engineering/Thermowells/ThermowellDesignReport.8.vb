@@ -19,8 +19,8 @@ Namespace Core.Engineering.Thermowells
 
     ''' <summary>
     ''' Builds the design summary: status, unsupported length and fluid velocity, plus the first
-    ''' value of each theoretical maximum. Length is checked against the thermowell's display unit
-    ''' standard and velocity against the process's own unit standard, so the two flags can differ.
+    ''' value of each theoretical maximum. Lengths are in inches and velocities in ft/s; velocity
+    ''' is converted from the process's own unit standard.
     ''' </summary>
     Public Function GetJSON() As JObject
       Dim json As New JObject
@@ -31,10 +31,8 @@ Namespace Core.Engineering.Thermowells
         json("Status") = OverallStatus.ToString
         ' Rounding uses Math.Round's default to-even mode, so a midpoint such as 2.125 becomes
         ' 2.12, not 2.13.
-        json("Length") = Math.Round(ParseDbl(If(.DisplayUnitStandard = EngineeringUtil.UnitStandards.English, _
-                                                .UnsupportedLength, EngineeringUtil.ConvertLength(.UnsupportedLength, _
-                                                                                                  EngineeringUtil.LengthUnits.Meter, _
-                                                                                                  EngineeringUtil.LengthUnits.Foot))), 2)
+        ' The configuration stores its lengths in inches whatever its display unit standard.
+        json("Length") = Math.Round(ParseDbl(.UnsupportedLength), 2)
         ' Velocity goes through the length converter because a per-second rate scales by its
         ' length unit alone: meters per second to feet per second uses the meter-to-foot factor.
         json("Velocity") = Math.Round(ParseDbl(If(_process.UnitStandard = EngineeringUtil.UnitStandards.English, _

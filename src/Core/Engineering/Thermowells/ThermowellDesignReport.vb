@@ -126,10 +126,10 @@ Partial Public Class ThermowellDesignReport
             If _process IsNot Nothing AndAlso Not String.IsNullOrEmpty(_process.Id) Then hasProcessData = True
 
             ' Each element compares a limit (sourceValue) with a computed value (targetValue).
-            ' English reads the Second half of each Pair, and every other standard falls to Case
-            ' Else and reads the First half.
+            ' Metric reads the Second half of each Pair (MPa), and English falls to Case Else and
+            ' reads the First half (psi).
             Select Case _outputUnits
-                Case EngineeringUtil.UnitStandards.English
+                Case EngineeringUtil.UnitStandards.Metric
                     'get value
                     If hasProcessData = True Then
                         sourceValue = AllowableStress.Second
@@ -395,9 +395,9 @@ Partial Public Class ThermowellDesignReport
     End Property
     Public ReadOnly Property ModulusTemperatureCorrectionFactor() As Double
         Get
-            ' Falls back to 1, meaning no temperature correction, when the room-temperature
-            ' modulus is not positive.
-            If ModulusAtRoomTemperature.First > 0 Then
+            ' Falls back to 1, meaning no temperature correction, when the reference modulus is
+            ' not positive.
+            If ModulusReference.First > 0 Then
                 Return ModulusAtOperatingTemperature.First / ModulusReference.First
             Else
                 Return 1
@@ -505,7 +505,7 @@ Partial Public Class ThermowellDesignReport
             ' Straight and tapered shanks use the root diameter as it is. Any other style averages
             ' the root and tip diameters.
             Select Case _thermowell.ShankStyle
-                Case ThermowellDesignConfiguration.ShankStyleTypes._Straight, ThermowellDesignConfiguration.ShankStyleTypes._Taper
+                Case ThermowellDesignConfiguration.ShankStyleTypes.Straight, ThermowellDesignConfiguration.ShankStyleTypes.Tapered
                     e.First = RootDiameter.First
                     e.Second = RootDiameter.Second
                 Case Else
@@ -582,14 +582,14 @@ Partial Public Class ThermowellDesignReport
             Dim db As Double = _thermowell.BoreSize / 12.0
             Dim dbm As Double = EngineeringUtil.ConvertLength(db, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter)
 
-            Dim de2 As Double = MathUtil.Average(_thermowell.RootDiameter / 12.0, _thermowell.TipDiameter / 12.0)
+            Dim de2 As Double = AverageDiameter.First
             Dim de2m As Double = EngineeringUtil.ConvertLength(de2, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter)
 
 
             ' This uses the hollow circular section formula I = π(D⁴ − d⁴)/64, giving ft⁴ for
             ' First and m⁴ for Second. A stepped shank uses the root diameter, and every other
-            ' style uses the root–tip mean. For example, D = 1 in and d = 0.25 in give about
-            ' 2.36e-6 ft⁴.
+            ' style uses AverageDiameter, as MassPerUnitLength does. For example, D = 1 in and
+            ' d = 0.25 in give about 2.36e-6 ft⁴.
             Select Case _thermowell.ShankStyle
                 Case ThermowellDesignConfiguration.ShankStyleTypes._Step
                     sm.First = (Math.PI * ((de ^ 4) - (db ^ 4))) / 64.0

@@ -18,17 +18,19 @@ Namespace Core.Engineering.Thermowells
         End Property
 
         ''' <summary>
-        ''' Only Fail counts. Unknown elements are ignored, so an empty profile or an all-Unknown
-        ''' one reports Pass.
+        ''' Fail wins; otherwise any Unknown element makes the result Unknown. An empty profile
+        ''' reports Pass.
         ''' </summary>
         Public ReadOnly Property OverallStatus() As ThermowellRatingProfileElement.StatusTypes
             Get
+                Dim result = ThermowellRatingProfileElement.StatusTypes.Pass
                 For Each profileElement As ThermowellRatingProfileElement In Me._profileElements.Values
                     If profileElement.Status = ThermowellRatingProfileElement.StatusTypes.Fail Then
                         Return ThermowellRatingProfileElement.StatusTypes.Fail
                     End If
+                    If profileElement.Status = ThermowellRatingProfileElement.StatusTypes.Unknown Then result = ThermowellRatingProfileElement.StatusTypes.Unknown
                 Next
-                Return ThermowellRatingProfileElement.StatusTypes.Pass
+                Return result
             End Get
         End Property
 #End Region

@@ -42,11 +42,11 @@ Namespace Core.Engineering.Utilities
         ''' <param name="measurement">The measurement to be converted into a fraction.</param>
         ''' <returns>Returns the formatted measurement string.</returns>
         Public Shared Function FormatAsFraction(measurement As Double) As String
+            Dim sign As String = String.Empty
             ' Zero returns "0" straight away and never gets a fraction.
             If measurement = 0 Then
                 Return measurement
             Else
-                Dim sign As String = String.Empty
 
                 'If we have a negative value, temporarily set to positive
                 If measurement < 0 Then
@@ -99,8 +99,8 @@ Namespace Core.Engineering.Utilities
                 End If
             End If
 
-            'No fraction found. Return the original value in string format.
-            Return measurement
+            'No fraction found. Return the original value in string format, with its sign.
+            Return sign & measurement
         End Function
 
         ''' <summary>

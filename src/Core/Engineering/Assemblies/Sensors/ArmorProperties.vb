@@ -237,7 +237,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             If (ap.ArmorType <> ArmorTypes.None) Then 'ignore if None
                 'Append the armor options
                 If (coi.CatalogSymbol <> "X") Then
-                    descriptors.Add(coi.ToString(True))
+                    descriptors.Add(coi.Name(True))
                 Else 'Other armor type
                     descriptors.Add("Armor:" & ap.ArmorTypeOther)
                 End If

@@ -403,7 +403,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                 Case AttachingDeviceTypes.SpringLoaded_Bayonet
                     Return "Spring Loaded w/ Bayonet"
                 Case AttachingDeviceTypes.SpringLoaded_Bayonet_Oil
-                    Return "Spring Loaded w/ Vayonet and Oil Seal"
+                    Return "Spring Loaded w/ Bayonet and Oil Seal"
                 Case Else
                     Return String.Empty
             End Select

@@ -12,6 +12,7 @@ Namespace Core.Engineering.Assemblies.Sensors
 
     Public Sub New()
       MyBase.New()
+      Me._stemMaterial = New Materials.Material
     End Sub
 
 #Region " Brand "
@@ -1542,7 +1543,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         Case BimetalProperties.DialWindowTypes.SafetyGlass
           result.Items.Add(New CatalogOptionItem("SafetyGlass", If(bm.Brand = Brands.Ashcroft, "SG", "S")))
       End Select
-      ' StemMaterial must be set before this call. The name is compared exactly, so only a
+      ' The name is compared exactly, so only a
       ' material named "316 SS" adds the stem material option.
       If bm.StemMaterial.Name = "316 SS" Then
         result.Items.Add(New CatalogOptionItem("Stem Mat.", If(bm.Brand = Brands.Ashcroft, "YW", "K")))
@@ -1660,7 +1661,7 @@ Namespace Core.Engineering.Assemblies.Sensors
     ''' <summary>
     ''' The base keys Id, TypeClass, Name, UserId and DisplaySettings are removed, so the graph
     ''' holds only thermometer settings. Enum values are saved by name, so renaming any enum member
-    ''' breaks loading of saved graphs. StemMaterial must be set.
+    ''' breaks loading of saved graphs.
     ''' </summary>
     Public Overrides ReadOnly Property ObjectGraph(ByVal keyPrefix As String) As Newtonsoft.Json.Linq.JObject
       Get

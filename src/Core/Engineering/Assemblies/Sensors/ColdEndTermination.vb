@@ -1297,7 +1297,7 @@ Public Class ColdEndTermination
     End Property
     Public ReadOnly Property TerminalBlockIsStandard() As Boolean
         Get
-            Return Not (EnableTerminalBlock() And _terminalBlock <> GetStandardTerminalBlock(_head))
+            Return Not (EnableTerminalBlock() And TerminalBlock <> GetStandardTerminalBlock(_head))
         End Get
     End Property
     Public Shared Function GetStandardTerminalBlock(ByVal head As Heads) As TerminalBlocks

@@ -182,7 +182,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                          If(displaySettings.DimensionUnits = UnitStandards.English, " (" & GetDimensionString_Precise(UnitStandards.English, lwp.Length) & ")", String.Empty) & " LW")
                 ' "X" means Other, whose text comes from the free-text LeadWireTypeOther.
                 If catalogOption.CatalogSymbol <> "X" Then
-                    list.Add(catalogOption(True))
+                    list.Add(catalogOption.Name(True))
                 Else
                     list.Add(lwp.LeadWireTypeOther)
                 End If

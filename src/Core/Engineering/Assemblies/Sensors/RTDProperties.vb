@@ -19,7 +19,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         'Resistance Temperature Detector
         Public Enum RTDTypes
             ''' <summary>
-            ''' Member names carry the data as RTD&lt;alpha x 10000&gt;_&lt;ohms at 0 deg
+            ''' Member names carry the data as RTD&lt;alpha x 100000&gt;_&lt;ohms at 0 deg
             ''' C&gt;_P&lt;tolerance in hundredths of a deg C&gt;. The GetRTDType functions parse
             ''' these names, so renaming a member changes its alpha, ohms and precision. A rename
             ''' also stops saved JSON from loading, since ObjectGraph stores the name.
@@ -140,9 +140,9 @@ Namespace Core.Engineering.Assemblies.Sensors
         End Property
         Public Shared Function GetRTDTypeAlpha(rtdType As RTDTypes) As Double
             If rtdType <> RTDTypes.Other Then
-                ' Alpha is the number after "RTD": RTD385_100_P30 gives 385 / 10000 = 0.0385, and
-                ' RTD672_120_P74 gives 0.0672.
-                Return ParseInt(Between(rtdType.ToString, "RTD", "_")) / 10000.0
+                ' Alpha is the number after "RTD": RTD385_100_P30 gives 385 / 100000 = 0.00385, and
+                ' RTD672_120_P74 gives 0.00672.
+                Return ParseInt(Between(rtdType.ToString, "RTD", "_")) / 100000.0
             Else
                 Return 0.0
             End If
@@ -253,7 +253,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             Dim parenthesesName = SYMBOL_PLUSMINUS & EngineeringUtil.GetDegreesString(unitStandard, EngineeringUtil.ConvertDegrees(precision, temperatureUnitsDegC, temperatureUnitsDegF)) & (If(includeClass, "; Class=" & thermometerClass, String.Empty))
             Dim description = CStr(ohms) & " " & SYMBOL_OMEGA & ", " _
                 & SYMBOL_ALPHA_LOWER & "=" & CStr(alpha) & (If(includeClass, ", Class=" & thermometerClass, String.Empty)) & ", " _
-                & SYMBOL_PLUSMINUS & EngineeringUtil.GetDegreesString(unitStandard, EngineeringUtil.ConvertDegrees(precision, temperatureUnitsDegC, temperatureUnitsDegF)) & " Accuracy at " & EngineeringUtil.GetDegreesString(unitStandard, 32.0)
+                & SYMBOL_PLUSMINUS & EngineeringUtil.GetDegreesString(unitStandard, EngineeringUtil.ConvertDegrees(precision, temperatureUnitsDegC, temperatureUnitsDegF)) & " Accuracy at " & EngineeringUtil.GetTemperatureString(unitStandard, 32.0)
 
             Dim coi = New CatalogOptionItem(rtdType.ToString,
                                             String.Empty,
@@ -794,7 +794,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             Dim list As New List(Of String)
 
             With s.RTD
-                list.Add(GetElementConstructionString(.ElementConstructionType) & " Costr.")
+                list.Add(GetElementConstructionString(.ElementConstructionType) & " Constr.")
                 list.Add("Insul. " & StandardSensor.GetInsulatorMaterialString(GetStandardInsulatorMaterial(s.EnvironmentProperties.MaxTempAtTipF, .ElementConstructionType), True, noHtml))
                 If s.EnvironmentProperties.MaxTempAtTip.HasValue Then
                     list.Add("Max at Tip: " & EngineeringUtil.GetTemperatureString(s.EnvironmentProperties.MaxTempAtTipUnits, EngineeringObject.RoundedTempValue(s.EnvironmentProperties.MaxTempAtTipUnits, s.EnvironmentProperties.MaxTempAtTip.Value)))
@@ -806,10 +806,10 @@ Namespace Core.Engineering.Assemblies.Sensors
                 Else
                     list.Add("Mat. (" & Left(.TubeMaterial.Name, 25) & ")")
                 End If
-                ' With DimensionUnits.None the English value follows in parentheses. Length below
+                ' With Metric units the English value follows in parentheses. Length below
                 ' uses the same rule.
-                list.Add(GetDimensionString_Precise(displaySettings.DimensionUnits, .TubeDiameter) & If(displaySettings.DimensionUnits = DimensionUnits.None, " (" & GetDimensionString_Precise(UnitStandards.English, .TubeDiameter) & ")", String.Empty) & " OD")
-                list.Add(GetDimensionString_Precise(displaySettings.DimensionUnits, .Length) & If(displaySettings.DimensionUnits = DimensionUnits.None, " (" & GetDimensionString_Precise(UnitStandards.English, .Length) & ")", String.Empty) & " L")
+                list.Add(GetDimensionString_Precise(displaySettings.DimensionUnits, .TubeDiameter) & If(displaySettings.DimensionUnits = UnitStandards.Metric, " (" & GetDimensionString_Precise(UnitStandards.English, .TubeDiameter) & ")", String.Empty) & " OD")
+                list.Add(GetDimensionString_Precise(displaySettings.DimensionUnits, .Length) & If(displaySettings.DimensionUnits = UnitStandards.Metric, " (" & GetDimensionString_Precise(UnitStandards.English, .Length) & ")", String.Empty) & " L")
             End With
             ' " (Std)" is removed from the whole joined text, wherever it appears.
             Return TextUtil.Replace(TextUtil.JoinFromListOfString(list, ", "), " (Std)", String.Empty)
@@ -831,7 +831,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                         list.Add(GetRTDTypeCatalogOptionItem(displaySettings.EnvironmentUnits, Me.RTDType, False).Description)
                         list.Add(Sensor.GetElementTypeString(.ElementType) & " Element" _
                             & ", " & GetElementConstructionString(.ElementConstructionType) & " Construction")
-                        list.Add("OD=" & GetDimensionString_Precise(displaySettings.DimensionUnits, .TubeDiameter) & If(displaySettings.DimensionUnits = DimensionUnits.None, " (" & GetDimensionString_Precise(UnitStandards.English, .TubeDiameter) & ")", String.Empty) & ", L=" & GetDimensionString_Precise(displaySettings.DimensionUnits, .Length) & If(displaySettings.DimensionUnits = DimensionUnits.None, " (" & GetDimensionString_Precise(UnitStandards.English, .Length) & ")", String.Empty))
+                        list.Add("OD=" & GetDimensionString_Precise(displaySettings.DimensionUnits, .TubeDiameter) & If(displaySettings.DimensionUnits = UnitStandards.Metric, " (" & GetDimensionString_Precise(UnitStandards.English, .TubeDiameter) & ")", String.Empty) & ", L=" & GetDimensionString_Precise(displaySettings.DimensionUnits, .Length) & If(displaySettings.DimensionUnits = UnitStandards.Metric, " (" & GetDimensionString_Precise(UnitStandards.English, .Length) & ")", String.Empty))
 
                     End If
 

@@ -153,7 +153,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             Get
                 ' This relies on the instance created in the constructor. Replacing it through the
                 ' setter with Nothing would make this read fail.
-                Return _attachingDevice.AttachingDeviceType <> EngineeringUtil.AttachingDeviceTypes.None
+                Return _attachingDevice.AttachingDeviceType <> AttachingDeviceProperties.AttachingDeviceTypes.None
             End Get
         End Property
 

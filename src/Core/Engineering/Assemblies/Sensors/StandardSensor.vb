@@ -905,7 +905,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                 ' them. Its description reads e.g. "Other Tagging: <tag text>; Custom Options:
                 ' <custom text>".
                 coi = New CatalogOptionItem("Options", String.Empty, "X")
-                coi.AbbreviatedLabel = "Options"
+                coi.ShortName = "Options"
                 coi.Description = TextUtil.JoinFromListOfString(otherOptionsList, "; ")
 
                 option_.Items.Add(coi)

@@ -177,7 +177,7 @@ Namespace Core.Engineering.Assemblies.Sensors
 
             If tp.TransitionType Then
                 If item.CatalogSymbol <> "X" Then
-                    details.Add(item(True) + " Trans.")
+                    details.Add(item.Name(True) + " Trans.")
                 Else
                     'other, get description
                     details.Add("Trans: " + tp.TransitionTypeOther)

@@ -139,7 +139,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         Public Shared Function GetThermocoupleTypesList() As List(Of ProbeTypes.TCType.Types)
             Dim list As New List(Of ProbeTypes.TCType.Types)
             For Each type As ProbeTypes.TCType.Types In [Enum].GetValues(GetType(ProbeTypes.TCType.Types))
-                If type <> ProbeTypes.TCType.Types.None Then
+                If type <> ProbeTypes.TCType.Types.Unknown Then
                     list.Add(type)
                 End If
             Next
@@ -151,7 +151,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         ''' symbol. None gives "X".
         ''' </summary>
         Public Shared Function GetThermocoupleTypeCatalogSymbol(wglt As WireGasketLugThermocouple) As String
-            If Not wglt.ThermocoupleType = ProbeTypes.TCType.Types.None Then
+            If Not wglt.ThermocoupleType = ProbeTypes.TCType.Types.Unknown Then
                 Return wglt.ThermocoupleType.ToString
             Else
                 Return "X"
@@ -430,7 +430,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         Public Overrides ReadOnly Property Description(displaySettings As DisplaySettings) As String
             Get
                 Dim list As New List(Of String)
-                If Not ThermocoupleType = ProbeTypes.TCType.Types.None Then
+                If Not ThermocoupleType = ProbeTypes.TCType.Types.Unknown Then
                 End If
                 Dim value As String = TextUtil.JoinFromListOfString(list, "; ")
                 Return value

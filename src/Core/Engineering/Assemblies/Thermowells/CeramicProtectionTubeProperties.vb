@@ -726,7 +726,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 
         End Function
 
-        Public ReadOnly Property MatchingSensorLength(matchingSensor As Sensors.Sensor) As Double
+        Default Public ReadOnly Property MatchingSensorLength(matchingSensor As Sensors.Sensor) As Double
             Get
                 ' The matching sensor is 1.5 shorter than the tube, clamped at 0, e.g. a 12 tube
                 ' gives 10.5 and any tube of 1.5 or less gives 0.0.
@@ -753,9 +753,9 @@ Namespace Core.Engineering.Assemblies.Thermowells
                         ' clearance diameter.
                         Case Is <> 0
 
-                            For Each s In Sensors.StandardSensor.GetStandardDiametersList(Sensors.ISensor.SensorTypes.Thermocouple,
+                            For Each s In Sensors.StandardSensor.GetStandardDiametersList(sensorType,
                                                                                           EngineeringUtil.UnitStandards.Metric,
-                                                                                          sensorType,
+                                                                                          0,
                                                                                           maxDia,
                                                                                           Nothing,
                                                                                           False)

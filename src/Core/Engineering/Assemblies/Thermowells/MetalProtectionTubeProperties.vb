@@ -1067,25 +1067,23 @@ Namespace Core.Engineering.Assemblies.Thermowells
 				' 0.01 is left as clearance inside the pipe's inner diameter.
 				Dim diameter As Double = _pipe.InnerDiameter - 0.01
 
-				' With no positive diameter, no preference, or SensorTypes.None, the clearance
+				' With no positive diameter, no preference, or SensorTypes.Unknown, the clearance
 				' diameter is returned as is.
 				If diameter > 0 And preferStandard Then
 
 					Select Case sensorType
 
-						Case Sensors.ISensor.SensorTypes.None
+						Case Sensors.ISensor.SensorTypes.Unknown
 
 						Case Else
 
-							' This always queries the beaded-thermocouple, metric list and passes
-							' sensorType as an integer. The first parsable value not above the
+							' The metric list of the sensor type is queried. The first parsable value not above the
 							' clearance diameter wins, so the list's order decides which fitting
 							' size is chosen. Entries that do not parse are skipped.
 							For Each item In Sensors.StandardSensor. _
-							  GetStandardDiametersList(Sensors.
-								ISensor.SensorTypes.BeadedThermocouple,
+							  GetStandardDiametersList(sensorType,
 								Utilities.EngineeringUtil.UnitStandards.Metric,
-								CType(sensorType, Integer), diameter, Nothing, False)
+								0, diameter, Nothing, False)
 
 								Dim stdDia As Double = Library.Utilities.TextUtil.ParseDbl(item.Id, Double.NaN)
 
@@ -1245,7 +1243,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 				graph(keyPrefix & "ProcessConnectionSize") = Me.ProcessConnectionSize
 				' The free-text size is written only when it is not empty.
 				If Not String.IsNullOrEmpty(ProcessConnectionSize_Other) Then graph(keyPrefix & "ProcessConnectionSize_Other") = Me.ProcessConnectionSize_Other
-				graph(keyPrefix & Me.Pipe.GetType().Name) = Me.Pipe(keyPrefix)
+				graph(keyPrefix & Me.Pipe.GetType().Name) = Me.Pipe.ObjectGraph(keyPrefix)
 				graph(keyPrefix & "StemLength") = Me.StemLength
 				graph(keyPrefix & "OverallLength") = Me.OverallLength
 				graph(keyPrefix & "TipStyle") = Me.TipStyle.ToString()

@@ -733,14 +733,14 @@ Namespace Core.Engineering.Assemblies.Thermowells
                 ' hold only the variant's own data. FillFromObjectGraph still calls the base
                 ' reader, which then finds none of these keys.
                 obj.Remove(keyPrefix & NameOf(Id))
-                obj.Remove(keyPrefix & NameOf(TypeClass))
+                obj.Remove(keyPrefix & "TypeClass")
                 obj.Remove(keyPrefix & NameOf(Name))
                 obj.Remove(keyPrefix & NameOf(UserId))
                 obj.Remove(keyPrefix & NameOf(DisplaySettings))
                 ' Enums are saved by member name. Reordering enum members keeps saved data
                 ' readable, but a renamed member no longer matches on load.
                 obj(keyPrefix & NameOf(ShankStyle)) = ShankStyle.ToString
-                obj(keyPrefix & NameOf(ProcessPipe)) = ProcessPipe(keyPrefix)
+                obj(keyPrefix & NameOf(ProcessPipe)) = ProcessPipe.ObjectGraph(keyPrefix)
                 ' The flange key is the runtime type name of the Flange object, not a fixed
                 ' string. The reader builds the same key from _flangeProperties.GetType, so a
                 ' saved graph only loads into a flange of the same concrete type.

@@ -588,7 +588,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
         End Property
         Public ReadOnly Property StandardMaterial As Material
             Get
-                Return EngineeringHelper.GetMaterial(Material.MaterialType.SS_316)
+                Return EngineeringHelper.GetMaterial(4) ' 316 SS
             End Get
         End Property
 
@@ -1121,7 +1121,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                         Select Case _shankStyle
                             Case ShankStyles._Step
                                 Select Case _flangeProperties.Facing
-                                    Case FlangeProperties.FlangeFacing.RaisedFace, FlangeProperties.FlangeFacing.FlatFace
+                                    Case FlangeProperties.FlangeFacing.Raised, FlangeProperties.FlangeFacing.Flat
                                         Select Case _flangeProperties.Size
                                             Case 1.5 : Return 0.875
                                             Case 2 : Return 1.25
@@ -1132,7 +1132,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                                 End Select
                             Case ShankStyles.Straight
                                 Select Case _flangeProperties.Facing
-                                    Case FlangeProperties.FlangeFacing.RaisedFace, FlangeProperties.FlangeFacing.FlatFace
+                                    Case FlangeProperties.FlangeFacing.Raised, FlangeProperties.FlangeFacing.Flat
                                         Select Case _flangeProperties.Size
                                             Case 0.75 : Return 0.75
                                             Case 1.75 : Return 0.75
@@ -1156,7 +1156,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                                 End Select
                             Case ShankStyles.Tapered
                                 Select Case _flangeProperties.Facing
-                                    Case FlangeProperties.FlangeFacing.RaisedFace, FlangeProperties.FlangeFacing.FlatFace
+                                    Case FlangeProperties.FlangeFacing.Raised, FlangeProperties.FlangeFacing.Flat
                                         Select Case _flangeProperties.Size
                                             Case 0.75 : Return 0.75
                                             Case 1.0 : Return 0.875
@@ -1430,7 +1430,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                         Select Case _shankStyle
                             Case ShankStyles._Step
                                 Select Case _flangeProperties.Facing
-                                    Case FlangeProperties.FlangeFacing.RaisedFace, FlangeProperties.FlangeFacing.FlatFace
+                                    Case FlangeProperties.FlangeFacing.Raised, FlangeProperties.FlangeFacing.Flat
                                         Select Case _flangeProperties.Size
                                             Case 1.5 : Return 0.5
                                             Case 2 : Return 0.875
@@ -1441,7 +1441,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                                 End Select
                             Case ShankStyles.Tapered
                                 Select Case _flangeProperties.Facing
-                                    Case FlangeProperties.FlangeFacing.RaisedFace, FlangeProperties.FlangeFacing.FlatFace
+                                    Case FlangeProperties.FlangeFacing.Raised, FlangeProperties.FlangeFacing.Flat
                                         Select Case _flangeProperties.Size
                                             Case 0.75 : Return 0.625
                                             Case 1
@@ -1778,7 +1778,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
                             ' bore - 0.01. The first entry at or below the cap is returned, so the
                             ' list's order decides which diameter is chosen. This is skipped when
                             ' the sensor type is Unknown or preferStandard is False.
-                            For Each oItem As Shenker.Library.GenericObject In StandardSensor.GetStandardDiametersList(StandardSensor.SensorTypes.Standard, EngineeringUtil.UnitStandards.Metric, sensorType, _boreSize - 0.01, Nothing, False)
+                            For Each oItem As Shenker.Library.GenericObject In StandardSensor.GetStandardDiametersList(sensorType, EngineeringUtil.UnitStandards.Metric, 0, _boreSize - 0.01, Nothing, False)
                                 ' Entries whose Id does not parse as a number are skipped, not
                                 ' treated as 0.
                                 Dim dSens As Double = Shenker.Library.Utilities.TextUtil.ParseDbl(oItem.Id, Double.NaN)

@@ -32,6 +32,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
             NPS = 20    ' NPS Thread
             SAE = 100   ' SAE Modified Thread
             MT = 200    ' Machine Thread
+            DIN_2999_Parallel_Pipe_Thread = 300 ' DIN 2999 parallel pipe thread (drawn with its thread length)
         End Enum
         Public Property ThreadType() As ThreadTypes
             Get

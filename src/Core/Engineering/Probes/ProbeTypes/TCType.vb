@@ -257,7 +257,7 @@ Namespace Core.Engineering.Probes.ProbeTypes
 
             '--- Conversion process --- 
             For i = Me.LowLimitDegC To Me.HighLimitDegC Step increment
-                If mV > Me.Convert_CtoMV(i) And mV < Me.Convert_CtoMV(i + increment) Then
+                If mV > Me.Convert_CtoMV(i) AndAlso mV < Me.Convert_CtoMV(i + increment) Then
                     mvlim1 = Me.Convert_CtoMV(i)
                     ' This 0.5 must equal increment, or the interpolation uses the wrong upper
                     ' point.

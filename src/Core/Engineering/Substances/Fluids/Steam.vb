@@ -8,7 +8,7 @@ Namespace Core.Engineering.Substances.Fluids
 
         ''' <summary>
         ''' Builds steam from a gauge reading. For both unit standards the temperature ends in
-        ''' Kelvin and the pressure in absolute MPa.
+        ''' Rankine and the pressure in psia, the units Substance and Fluid store.
         ''' </summary>
         Public Shared Function GetSteam(temp As Double, gaugePressure As Double, unitStandard As EngineeringUtil.UnitStandards) As Steam
 
@@ -16,15 +16,15 @@ Namespace Core.Engineering.Substances.Fluids
             Dim absPres As Double
 
             If (unitStandard = EngineeringUtil.UnitStandards.Metric) Then
-                absTemp = EngineeringUtil.ConvertTemp(temp, EngineeringUtil.TemperatureUnits.DegC, EngineeringUtil.TemperatureUnits.Kelvin)
-                ' Metric gauge pressure is taken as MPa, and 1 atm (about 0.1013 MPa) is added
-                ' after converting.
-                absPres = gaugePressure + EngineeringUtil.ConvertPressure(Fluid.STANDARD_PRESSURE, EngineeringUtil.PressureUnits.Psi, EngineeringUtil.PressureUnits.MPa)
+                absTemp = EngineeringUtil.ConvertTemp(temp, EngineeringUtil.TemperatureUnits.DegC, EngineeringUtil.TemperatureUnits.Rankin)
+                ' Metric gauge pressure is taken as MPa, converted to psi, and 1 atm (14.6959 psi)
+                ' is added.
+                absPres = EngineeringUtil.ConvertPressure(gaugePressure, EngineeringUtil.PressureUnits.MPa, EngineeringUtil.PressureUnits.Psi) + Fluid.STANDARD_PRESSURE
             Else
-                absTemp = EngineeringUtil.ConvertTemp(temp, EngineeringUtil.TemperatureUnits.DegF, EngineeringUtil.TemperatureUnits.Kelvin)
-                ' Imperial gauge psi gets 14.6959 added before converting, so 100 psig becomes
-                ' 114.6959 psia, about 0.791 MPa.
-                absPres = EngineeringUtil.ConvertPressure(gaugePressure + Fluid.STANDARD_PRESSURE, EngineeringUtil.PressureUnits.Psi, EngineeringUtil.PressureUnits.MPa)
+                absTemp = EngineeringUtil.ConvertTemp(temp, EngineeringUtil.TemperatureUnits.DegF, EngineeringUtil.TemperatureUnits.Rankin)
+                ' Imperial gauge psi gets 14.6959 added, so 100 psig becomes 114.6959 psia, about
+                ' 0.791 MPa.
+                absPres = gaugePressure + Fluid.STANDARD_PRESSURE
             End If
 
             Return New Steam(CDec(absTemp), CDec(absPres))

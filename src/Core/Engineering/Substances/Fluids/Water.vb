@@ -58,7 +58,7 @@ Namespace Core.Engineering.Substances.Fluids
         ''' </summary>
         Private Shared I As List(Of Integer)
         Private Shared J As List(Of Integer)
-        Private Shared n As List(Of Decimal)
+        Private Shared n As List(Of Double)
 
         ''' <summary>
         ''' Unknown matches no case and leaves all three lists empty.
@@ -66,7 +66,7 @@ Namespace Core.Engineering.Substances.Fluids
         Private Sub InitializeThermodynamicCoefficients(tdRegion As ThermodynamicRegions)
             I = New List(Of Integer)
             J = New List(Of Integer)
-            n = New List(Of Decimal)
+            n = New List(Of Double)
 
             Select Case tdRegion
                 Case ThermodynamicRegions.Region1
@@ -85,8 +85,8 @@ Namespace Core.Engineering.Substances.Fluids
                     n.Add(-0.018990068218419D) : n.Add(-0.032529748770505D) : n.Add(-0.021841717175414D) : n.Add(-5.283835796993E-05D) : n.Add(-0.00047184321073267D)
                     n.Add(-0.00030001780793026D) : n.Add(4.7661393906987E-05D) : n.Add(-4.4141845330846E-06D) : n.Add(-7.269499629759E-16D) : n.Add(-3.1679644845054E-05D)
                     n.Add(-2.8270797985312E-06D) : n.Add(-8.5205128120103E-10D) : n.Add(-2.2425281908E-06D) : n.Add(-6.5171222895601E-07D) : n.Add(-1.4341729937924E-13D)
-                    n.Add(-4.0516996860117E-07D) : n.Add(-1.2734301741641E-09D) : n.Add(-1.7424871230634E-10D) : n.Add(-6.87621313E-19D) : n.Add(1.44783078E-20D)
-                    n.Add(2.63358E-23D) : n.Add(-1.19476E-23D) : n.Add(1.8228E-24D) : n.Add(-9.35E-26D)
+                    n.Add(-4.0516996860117E-07D) : n.Add(-1.2734301741641E-09D) : n.Add(-1.7424871230634E-10D) : n.Add(-6.8762131295531E-19) : n.Add(1.4478307828521E-20)
+                    n.Add(2.6335781662795E-23) : n.Add(-1.1947622640071E-23) : n.Add(1.8228094581404E-24) : n.Add(-9.3537087292458E-26)
 
                 Case ThermodynamicRegions.Region2
                     'IAPWS IF97 Table 8 & Table 9 (Region 2)
@@ -103,11 +103,11 @@ Namespace Core.Engineering.Substances.Fluids
                     n.Add(-3.3032641670203E-05D) : n.Add(-0.00018948987516315D) : n.Add(-0.0039392777243355D) : n.Add(-0.043797295650573D) : n.Add(-2.6674547914087E-05D)
                     n.Add(2.0481737692309E-08D) : n.Add(4.3870667284435E-07D) : n.Add(-3.227767723857E-05D) : n.Add(-0.0015033924542148D) : n.Add(-0.040668253562649D)
                     n.Add(-7.8847309559367E-10D) : n.Add(1.2790717852285E-08D) : n.Add(4.8225372718507E-07D) : n.Add(2.2922076337661E-06D) : n.Add(-1.6714766451061E-11D)
-                    n.Add(-0.0021171472321355D) : n.Add(-23.895741934104D) : n.Add(-5.9059564324E-18D) : n.Add(-1.2621808899101E-06D) : n.Add(-0.038946842435739D)
-                    n.Add(1.1256211360459E-11D) : n.Add(-8.2311340897998D) : n.Add(1.9809712802088E-08D) : n.Add(1.040696521E-19D) : n.Add(-1.0234747095929E-13D)
-                    n.Add(-1.0018179379511E-09D) : n.Add(-8.0882908646985E-11D) : n.Add(0.10693031879409D) : n.Add(-0.33662250574171D) : n.Add(8.919E-25D)
-                    n.Add(3.0629316876232E-13D) : n.Add(-4.2002467698208E-06D) : n.Add(-5.91E-26D) : n.Add(3.7826947613457E-06D) : n.Add(-1.2768608934681E-15D)
-                    n.Add(1E-28D) : n.Add(5.54147153508E-17D) : n.Add(-9.436970724121E-07D)
+                    n.Add(-0.0021171472321355D) : n.Add(-23.895741934104D) : n.Add(-5.905956432427E-18) : n.Add(-1.2621808899101E-06D) : n.Add(-0.038946842435739D)
+                    n.Add(1.1256211360459E-11D) : n.Add(-8.2311340897998D) : n.Add(1.9809712802088E-08D) : n.Add(1.0406965210174E-19) : n.Add(-1.0234747095929E-13D)
+                    n.Add(-1.0018179379511E-09D) : n.Add(-8.0882908646985E-11D) : n.Add(0.10693031879409D) : n.Add(-0.33662250574171D) : n.Add(8.9185845355421E-25)
+                    n.Add(3.0629316876232E-13D) : n.Add(-4.2002467698208E-06D) : n.Add(-5.9056029685639E-26) : n.Add(3.7826947613457E-06D) : n.Add(-1.2768608934681E-15D)
+                    n.Add(7.3087610595061E-29) : n.Add(5.54147153508E-17D) : n.Add(-9.436970724121E-07D)
 
                 Case ThermodynamicRegions.Region3
                     'IAPWS IF97 Table 25 & Table 26 (Region 3)
@@ -130,7 +130,7 @@ Namespace Core.Engineering.Substances.Fluids
                     'Table 41 & Table 42 (Region 5)
                     I.Add(1) : I.Add(1) : I.Add(1) : I.Add(2) : I.Add(3)
                     J.Add(0) : J.Add(1) : J.Add(3) : J.Add(9) : J.Add(3)
-                    n.Add(-0.00012563183589592D) : n.Add(0.0021774678714571D) : n.Add(-0.004594182089991D) : n.Add(-3.9724828359569E-06D) : n.Add(1.2919228289784E-07D)
+                    n.Add(-0.00012563183589592D) : n.Add(0.0021774678714571D) : n.Add(-0.004594282089991) : n.Add(-3.9724828359569E-06D) : n.Add(1.2919228289784E-07D)
             End Select
         End Sub
 
