@@ -61,7 +61,7 @@ Public Class ThermowellTests
 
     <Fact>
     Public Sub RatesThermowellDesign_InEnglishAndMetricUnits()
-        ' 3/4-1" NPT tapered well, U = L = 4.5", Q = 7/8", B = 5/8", d = 0.26", t = 1/4", water at 10 ft/s.
+        ' 1" NPT tapered well, U = L = 4.5", Q = 7/8", B = 5/8", d = 0.26", t = 1/4", water at 10 ft/s.
         ' Re = 7.02e4, St = 0.188, fs = St·V/B = 36.09 Hz; fa = (1.875²/2π)√(EI/m)/L² with I, m at A
         ' = 1222.5 Hz; Hf 1.3194, Has 0.98366, Haf 0.93792, Hc = 1 − 0.9·A/L = 0.825 → fnc = 1227.7 Hz,
         ' in-line limit 0.4·fnc = 491.1 Hz. Sa = (28.138e6/28.3e6)·5400 = 5369.2 psi; oscillating root
@@ -114,9 +114,9 @@ Public Class ThermowellTests
         Assert.Contains("Incomplete", r.OverallStatusString)
         Assert.Equal("Unknown", r.GetJSON()("Status").ToString())
 
-        ' Entered as flow: 52,012.6 lb/h of 62 lb/ft³ water through a 2" sch 40 bore (2.067") is
+        ' Entered as flow: 52,011.9 lb/h of 62 lb/ft³ water through a 2" sch 40 bore (2.067") is
         ' 10 ft/s, so the well sees the same fs = 36.09 Hz.
-        Dim byFlow = WaterEnglish(0) : byFlow.EnterAsFlow = True : byFlow.FlowRate = 52012.6
+        Dim byFlow = WaterEnglish(0) : byFlow.EnterAsFlow = True : byFlow.FlowRate = 52011.9
         byFlow.Pipe.OuterDiameter = 2.375 : byFlow.Pipe.WallThickness = 0.154
         Near(36.089, New ThermowellDesignReport(Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625), byFlow).WakeFrequency)
 
