@@ -58,7 +58,15 @@ INSERT INTO OutsideSalesCompanies (outsidesalescompany_id, companyname, contacti
 INSERT INTO SalesTerritories (territoryid, territoryname, territorydescription, outsidesalescompany_id,
                               countrycode, stateprovince, postalcode_start, postalcode_end,
                               outsidesalesrepuserids, insidesalesrepuserids) VALUES
-('TER000000000001', 'Illinois', 'Illinois (ZIP 60001-62999)', 'OSC000000000001', 'US', 'IL', '60001', '62999', NULL, NULL);
+('TER000000000001', 'Illinois', 'Illinois (ZIP 60001-62999)', 'OSC000000000001', 'US', 'IL', '60001', '62999', 'REP000000000001', NULL);
+
+-- the territory's outside sales rep (a user, so GetSalesTerritories can fill the rep from its RepUser rows)
+DELETE FROM UserInfo WHERE user_id = 'REP000000000001';
+DELETE FROM Users WHERE user_id = 'REP000000000001';
+INSERT INTO Users (user_id, username, userstatus, isoutsidesalesrep, createdwhen) VALUES
+('REP000000000001', 'jsmith', 1, 1, UTC_TIMESTAMP());
+INSERT INTO UserInfo (user_id, firstname, lastname, email, phone) VALUES
+('REP000000000001', 'John', 'Smith', 'jsmith@example.com', '(312) 555-0100');
 
 -- ------------------------------------------------------------ GRMS customers (table CM, read over ODBC)
 INSERT INTO CM (NUMBER, CLASS, NAME, ADDRESS, CITY, STATE, ZIP, CREDIT) VALUES
