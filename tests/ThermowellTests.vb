@@ -66,7 +66,11 @@ Public Class ThermowellTests
         ' = 1222.5 Hz; Hf 1.3194, Has 0.98366, Haf 0.93792, Hc = 1 − 0.9·A/L = 0.825 → fnc = 1227.7 Hz,
         ' in-line limit 0.4·fnc = 491.1 Hz. Sa = (28.138e6/28.3e6)·5400 = 5369.2 psi; oscillating root
         ' stress 2.3·√(SL²+SD²) = 170.1 psi; von Mises 104.3 psi < 1.5·20 ksi; shank rating 7252.9 psi.
-        Dim r As New ThermowellDesignReport(Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625), WaterEnglish(10))
+        ' The material comes from the database through EngineeringHelper, as the site takes it.
+        TestAppConfig.Keep()
+        Dim cfg = Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625)
+        cfg.ThermowellMaterial = EngineeringHelper.GetMaterialByName("316 SS")
+        Dim r As New ThermowellDesignReport(cfg, WaterEnglish(10))
         Assert.True(r.RatingCalculable)
         Near(36.089, r.WakeFrequency)
         Near(1227.7, r.InstalledNaturalFrequency)
