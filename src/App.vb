@@ -1,7 +1,7 @@
 Imports System.Web
 Imports LANDAVEL.Apps.Common.Core
 Imports LANDAVEL.Apps.Common.Core.Member
-Imports LANDAVEL.Apps.Common.Web.UI
+Imports LANDAVEL.Apps.Common.UI
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports Shenker.Library.Auditing
@@ -57,12 +57,9 @@ Public Class App
         Dim ar As System.Runtime.Remoting.Messaging.AsyncResult = r
         Dim aDelegate As LogMemberActivity_Delegate = ar.AsyncDelegate
         ' EndInvoke has to be called once for each BeginInvoke to release the call's
-        ' resources. It rethrows any exception raised inside LogMemberActivity; unhandled on
-        ' this pool thread that would end the process, so it is caught here.
-        Try
-            Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
-        Catch ex As Exception
-        End Try
+        ' resources. It rethrows, on the pool thread, any exception raised inside
+        ' LogMemberActivity.
+        Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
     End Sub
 
     Public Function LogMemberActivity(ByVal activity As LANDAVELMemberActivity) As ActionResult

@@ -215,19 +215,3 @@ Public Class DataTests
     End Sub
 
 End Class
-
-' On Mono, the first use of System.Web (HttpRuntime) swaps ConfigurationManager over to the web configuration,
-' which outside a web site is machine.config only: the test assembly's connection strings and appSettings vanish.
-' Keep() runs that swap once, then puts the test assembly's own configuration back.
-Friend Module TestAppConfig
-    Private _done As Boolean
-    Public Sub Keep()
-        SyncLock GetType(TestAppConfig)
-            If _done Then Return
-            Dim appPath = System.Web.HttpRuntime.AppDomainAppPath
-            Dim clientSystem = Activator.CreateInstance(GetType(ConfigurationManager).Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True)
-            GetType(ConfigurationManager).GetMethod("ChangeConfigurationSystem", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {clientSystem})
-            _done = True
-        End SyncLock
-    End Sub
-End Module

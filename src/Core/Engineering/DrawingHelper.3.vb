@@ -350,12 +350,13 @@ Partial Public NotInheritable Class DrawingHelper
             ' - 88) / 46) = Floor(19.8) = 19.
             Dim nPerPage As Integer = Math.Floor((canvasRectangle.Height - (headerHeight + (2 * (internalHPadding + internalVPadding)))) / rowHeight)
 
-            ' Example: width 1800 gives columns 300 wide and charWidth CInt(11.54) = 12.
+            ' Example: width 1800 gives columns 300 wide and charWidth CInt(11.54) = 12. A column
+            ' holds 26 characters; a longer tag widens it (a 30-character tag gives 360).
             columnWidth = CInt(canvasRectangle.Width / 6)
             Dim fixedColumnWidth As Integer = columnWidth
             Dim charWidth As Integer = CInt(columnWidth / 26)
             Dim maxTagNumberLength As Integer = a.TagNumberMaxChars(26)
-            columnWidth = If(maxTagNumberLength * charWidth < columnWidth, maxTagNumberLength * charWidth, columnWidth)
+            columnWidth = If(maxTagNumberLength * charWidth > columnWidth, maxTagNumberLength * charWidth, columnWidth)
             columnWidth = If(columnWidth > fixedColumnWidth, columnWidth, fixedColumnWidth)
             ' Example: 1800 / 300 gives 6 columns per page.
             Dim nPerRow As Integer = Math.Floor(canvasRectangle.Width / columnWidth)
@@ -386,7 +387,6 @@ Partial Public NotInheritable Class DrawingHelper
                         iRowCount = 0
                     End If
                 Else
-                    Dim n As Double = Math.Floor(iRowCount + (1 / iCol))
                     If iRowCount + 1 > nPerPage Then
                         iCol += 1 ' next col
                         iRowCount = 0
