@@ -3,7 +3,14 @@
 ' kept in view state and posted selections are not read back.
 Namespace Telerik.Web.UI
 
-    Public Class RadComboBoxItem
+    Friend Interface ISingleSelection
+        Sub ClearSelection()
+    End Interface
+
+    ''' <summary>
+    ''' An item of a single-selection list: selecting it clears the rest of its list's selection.
+    ''' </summary>
+    Public MustInherit Class SingleSelectionItem
         Implements IOwnedItem
 
         Public Property Text As String = String.Empty
@@ -12,16 +19,13 @@ Namespace Telerik.Web.UI
 
         Private _selected As Boolean
 
-        ''' <summary>
-        ''' Selecting an item clears the rest of its combo box's selection.
-        ''' </summary>
         Public Property Selected As Boolean
             Get
                 Return _selected
             End Get
             Set(value As Boolean)
-                Dim combo = TryCast(Owner, RadComboBox)
-                If value AndAlso combo IsNot Nothing Then combo.ClearSelection()
+                Dim list = TryCast(Owner, ISingleSelection)
+                If value AndAlso list IsNot Nothing Then list.ClearSelection()
                 _selected = value
             End Set
         End Property
@@ -30,20 +34,25 @@ Namespace Telerik.Web.UI
 
     End Class
 
-    Public Class RadComboBox
+    Public Class RadComboBoxItem : Inherits SingleSelectionItem
+    End Class
+
+    Public Class DropDownListItem : Inherits SingleSelectionItem
+    End Class
+
+    ''' <summary>
+    ''' A select element with at most one selected item.
+    ''' </summary>
+    Public MustInherit Class SingleSelectionList(Of TItem As SingleSelectionItem)
         Inherits WebControl
+        Implements ISingleSelection
 
         Public Sub New()
             MyBase.New(HtmlTextWriterTag.Select)
-            Items = New RadItemCollection(Of RadComboBoxItem)(Me)
+            Items = New RadItemCollection(Of TItem)(Me)
         End Sub
 
-        Public ReadOnly Property Items As RadItemCollection(Of RadComboBoxItem)
-
-        ''' <summary>
-        ''' The text typed into the box. A select element has no typed text, so it is not rendered.
-        ''' </summary>
-        Public Property Text As String = String.Empty
+        Public ReadOnly Property Items As RadItemCollection(Of TItem)
 
         ''' <summary>
         ''' -1 when nothing is selected. Setting an index outside the items clears the selection.
@@ -71,11 +80,41 @@ Namespace Telerik.Web.UI
             End Get
         End Property
 
-        Public Sub ClearSelection()
+        Public Sub ClearSelection() Implements ISingleSelection.ClearSelection
             For Each item In Items
                 item.Selected = False
             Next
         End Sub
+
+        ''' <summary>
+        ''' A disabled select gets the disabled attribute.
+        ''' </summary>
+        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
+            MyBase.AddAttributesToRender(writer)
+            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
+        End Sub
+
+        Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
+            For Each item In Items
+                RenderOption(writer, item.Text, item.Value, item.Selected, item.Enabled)
+            Next
+        End Sub
+
+    End Class
+
+    Public Class RadComboBox
+        Inherits SingleSelectionList(Of RadComboBoxItem)
+
+        ''' <summary>
+        ''' The text typed into the box. A select element has no typed text, so it is not rendered.
+        ''' </summary>
+        Public Property Text As String = String.Empty
 
         ''' <summary>
         ''' The first item with this value (case-sensitive), or Nothing.
@@ -87,117 +126,10 @@ Namespace Telerik.Web.UI
             Return Nothing
         End Function
 
-        ''' <summary>
-        ''' A disabled select gets the disabled attribute.
-        ''' </summary>
-        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
-            MyBase.AddAttributesToRender(writer)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
-        End Sub
-
-        Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
-            For Each item In Items
-                RenderOption(writer, item.Text, item.Value, item.Selected, item.Enabled)
-            Next
-        End Sub
-
-    End Class
-
-    Public Class DropDownListItem
-        Implements IOwnedItem
-
-        Public Property Text As String = String.Empty
-        Public Property Value As String = String.Empty
-        Public Property Enabled As Boolean = True
-
-        Private _selected As Boolean
-
-        ''' <summary>
-        ''' Selecting an item clears the rest of its drop-down list's selection.
-        ''' </summary>
-        Public Property Selected As Boolean
-            Get
-                Return _selected
-            End Get
-            Set(value As Boolean)
-                Dim list = TryCast(Owner, RadDropDownList)
-                If value AndAlso list IsNot Nothing Then list.ClearSelection()
-                _selected = value
-            End Set
-        End Property
-
-        Friend Property Owner As Object Implements IOwnedItem.Owner
-
     End Class
 
     Public Class RadDropDownList
-        Inherits WebControl
-
-        Public Sub New()
-            MyBase.New(HtmlTextWriterTag.Select)
-            Items = New RadItemCollection(Of DropDownListItem)(Me)
-        End Sub
-
-        Public ReadOnly Property Items As RadItemCollection(Of DropDownListItem)
-
-        ''' <summary>
-        ''' -1 when nothing is selected. Setting an index outside the items clears the selection.
-        ''' </summary>
-        Public Property SelectedIndex As Integer
-            Get
-                For i = 0 To Items.Count - 1
-                    If Items(i).Selected Then Return i
-                Next
-                Return -1
-            End Get
-            Set(value As Integer)
-                ClearSelection()
-                If value >= 0 AndAlso value < Items.Count Then Items(value).Selected = True
-            End Set
-        End Property
-
-        ''' <summary>
-        ''' The selected item's value, or an empty string when nothing is selected.
-        ''' </summary>
-        Public ReadOnly Property SelectedValue As String
-            Get
-                Dim index = SelectedIndex
-                Return If(index < 0, String.Empty, Items(index).Value)
-            End Get
-        End Property
-
-        Public Sub ClearSelection()
-            For Each item In Items
-                item.Selected = False
-            Next
-        End Sub
-
-        ''' <summary>
-        ''' A disabled select gets the disabled attribute.
-        ''' </summary>
-        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
-            MyBase.AddAttributesToRender(writer)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
-        End Sub
-
-        Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
-            For Each item In Items
-                RenderOption(writer, item.Text, item.Value, item.Selected, item.Enabled)
-            Next
-        End Sub
-
+        Inherits SingleSelectionList(Of DropDownListItem)
     End Class
 
     Public Class RadListBoxItem
