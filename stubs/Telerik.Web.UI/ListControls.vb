@@ -41,14 +41,36 @@ Namespace Telerik.Web.UI
     End Class
 
     ''' <summary>
+    ''' A select element named by its UniqueID; a disabled one gets the disabled attribute.
+    ''' </summary>
+    Public MustInherit Class SelectControl
+        Inherits WebControl
+
+        Protected Sub New()
+            MyBase.New(HtmlTextWriterTag.Select)
+        End Sub
+
+        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
+            MyBase.AddAttributesToRender(writer)
+            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
+        End Sub
+
+    End Class
+
+    ''' <summary>
     ''' A select element with at most one selected item.
     ''' </summary>
     Public MustInherit Class SingleSelectionList(Of TItem As SingleSelectionItem)
-        Inherits WebControl
+        Inherits SelectControl
         Implements ISingleSelection
 
         Public Sub New()
-            MyBase.New(HtmlTextWriterTag.Select)
             Items = New RadItemCollection(Of TItem)(Me)
         End Sub
 
@@ -84,20 +106,6 @@ Namespace Telerik.Web.UI
             For Each item In Items
                 item.Selected = False
             Next
-        End Sub
-
-        ''' <summary>
-        ''' A disabled select gets the disabled attribute.
-        ''' </summary>
-        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
-            MyBase.AddAttributesToRender(writer)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
         End Sub
 
         Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
@@ -142,11 +150,7 @@ Namespace Telerik.Web.UI
     ''' Any number of items may be selected.
     ''' </summary>
     Public Class RadListBox
-        Inherits WebControl
-
-        Public Sub New()
-            MyBase.New(HtmlTextWriterTag.Select)
-        End Sub
+        Inherits SelectControl
 
         Public ReadOnly Property Items As New RadItemCollection(Of RadListBoxItem)(Nothing)
 
@@ -173,18 +177,8 @@ Namespace Telerik.Web.UI
             Return Nothing
         End Function
 
-        ''' <summary>
-        ''' A disabled select gets the disabled attribute.
-        ''' </summary>
-        Public Overrides ReadOnly Property SupportsDisabledAttribute As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
         Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
             MyBase.AddAttributesToRender(writer)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
             writer.AddAttribute(HtmlTextWriterAttribute.Multiple, "multiple")
         End Sub
 
