@@ -1,5 +1,6 @@
 -- LANDAVEL Apps: reference data for db/schema.sql (load after it).
--- Plain reference data only; no users (tests create them through the procedures).
+-- Plain reference data, and one user: the territory's sales rep (tests create the other users
+-- through the procedures).
 
 SET NAMES utf8mb4;
 
@@ -17,8 +18,8 @@ DELETE FROM MaterialApplication;
 DELETE FROM PipeSizes;
 
 -- ------------------------------------------------------------ configuration settings
--- AppHelper.Encrypt/Decrypt (TripleDES) use the UTF-8 bytes of these strings as key and IV
--- (shared/gaps/web.md J11), so the key is 24 ASCII characters (three different 8-byte
+-- AppHelper.Encrypt/Decrypt (TripleDES) use the UTF-8 bytes of these strings as key and IV,
+-- so the key is 24 ASCII characters (three different 8-byte
 -- parts, so not a weak key) and the IV 8 ASCII characters.
 -- ConfigurationSettings.IsMatch(key) compares Base64(SHA256(key & keySalt)) with keyHash;
 -- the key that matches is 'landavel-example-key'.

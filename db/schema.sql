@@ -6,7 +6,7 @@
 -- Load with:  mariadb landavel < db/schema.sql   (then db/data.sql)
 -- Reloading drops and re-creates every view, table and procedure in this file.
 --
--- Conventions (shared/gaps/procs.md section 0):
+-- Conventions:
 --  * procedure names as the code calls them; parameters named as the code binds them,
 --    without the leading '@', in the order the code lists them (positional callers bind
 --    by order);
@@ -836,7 +836,7 @@ CREATE TABLE GRMSCache (
 
 
 -- ====================================================================== views
--- Each view carries the columns one hydrator group reads (procs.md section 7), under the
+-- Each view carries the columns one hydrator group reads, under the
 -- names the hydrators use.
 
 -- [User] + [UserInfo] + [MemberFlags]
@@ -1348,6 +1348,7 @@ LEFT JOIN Users uu ON uu.user_id = i.updatedby;
 
 -- ================================================================= procedures
 DROP PROCEDURE IF EXISTS x_saveMatchingSensorConfiguration;
+DROP PROCEDURE IF EXISTS x_selectSorted;
 DROP PROCEDURE IF EXISTS p_getConfigurationSettings;
 DROP PROCEDURE IF EXISTS p_insertLoginLog;
 DROP PROCEDURE IF EXISTS p_updateMaintenanceLog;
@@ -1455,6 +1456,38 @@ DROP PROCEDURE IF EXISTS p_getGRMSCache;
 DROP PROCEDURE IF EXISTS p_updateGRMSCache;
 
 DELIMITER $$
+
+-- internal (not called by the code): one page of the rows of view viewName whose keyColumn the caller put in
+-- temporary table t_sorted (column x_key), in the order of a grid sort expression: a column of that view,
+-- optionally followed by " ASC" or " DESC". Any other expression keeps defaultOrder, which also breaks ties.
+-- Drops t_sorted.
+CREATE PROCEDURE x_selectSorted(
+  IN viewName VARCHAR(64),
+  IN keyColumn VARCHAR(64),
+  IN sortExpression VARCHAR(255),
+  IN defaultOrder VARCHAR(255),
+  IN maxRows INT,
+  IN startIndex INT)
+BEGIN
+  DECLARE l_expr VARCHAR(255) DEFAULT TRIM(COALESCE(sortExpression, ''));
+  DECLARE l_desc TINYINT DEFAULT UPPER(l_expr) LIKE '% DESC';
+  DECLARE l_column VARCHAR(64) DEFAULT NULL;
+  IF l_desc THEN
+    SET l_expr = TRIM(LEFT(l_expr, CHAR_LENGTH(l_expr) - 5));
+  ELSEIF UPPER(l_expr) LIKE '% ASC' THEN
+    SET l_expr = TRIM(LEFT(l_expr, CHAR_LENGTH(l_expr) - 4));
+  END IF;
+  SELECT c.COLUMN_NAME INTO l_column FROM information_schema.COLUMNS c
+  WHERE c.TABLE_SCHEMA = DATABASE() AND c.TABLE_NAME = viewName AND c.COLUMN_NAME = l_expr LIMIT 1;
+  SET @x_sorted_sql = CONCAT('SELECT v.* FROM `', viewName, '` v JOIN t_sorted s ON s.x_key = v.`', keyColumn, '` ORDER BY ',
+    IF(l_column IS NULL, '', CONCAT('`', l_column, '`', IF(l_desc, ' DESC', ''), ', ')), defaultOrder, ' LIMIT ? OFFSET ?');
+  SET @x_sorted_rows = IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
+  SET @x_sorted_offset = GREATEST(COALESCE(startIndex, 0), 0);
+  PREPARE x_sorted FROM @x_sorted_sql;
+  EXECUTE x_sorted USING @x_sorted_rows, @x_sorted_offset;
+  DEALLOCATE PREPARE x_sorted;
+  DROP TEMPORARY TABLE t_sorted;
+END$$
 
 -- internal (not called by the code): insert or update one matching sensor configuration; with no id, the one already attached to the thermowell configuration is reused
 CREATE PROCEDURE x_saveMatchingSensorConfiguration(
@@ -1614,14 +1647,12 @@ CREATE PROCEDURE p_getSalesTerritories(
   IN sortExpression VARCHAR(255),
   IN filterString VARCHAR(255))
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_Territory t) AS RecordCount,
          (SELECT COUNT(*) FROM v_Territory t WHERE (COALESCE(filterString, '') = '' OR t.Territoryname LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT t.* FROM v_Territory t
-  WHERE (COALESCE(filterString, '') = '' OR t.Territoryname LIKE CONCAT('%', filterString, '%'))
-  ORDER BY t.Territoryname, t.TerritoryId
-  LIMIT l_rows OFFSET l_offset;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT t.TerritoryId AS x_key FROM v_Territory t
+  WHERE (COALESCE(filterString, '') = '' OR t.Territoryname LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_Territory', 'TerritoryId', sortExpression, 'Territoryname, TerritoryId', maxRows, startIndex);
   SELECT u.user_id AS UserId, u.username, i.firstname, i.lastname, i.email, i.phone
   FROM Users u LEFT JOIN UserInfo i ON i.user_id = u.user_id
   WHERE u.isinsidesalesrep <> 0 OR u.isoutsidesalesrep <> 0
@@ -1867,20 +1898,18 @@ CREATE PROCEDURE p_getMembers(
   IN sortExpression VARCHAR(255),
   IN filterString VARCHAR(255))
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_User v JOIN Users u ON u.user_id = v.UserId
           WHERE u.isdeleted = 0 AND (COALESCE(status, 0) = 0 OR v.userstatus = status)) AS RecordCount,
          (SELECT COUNT(*) FROM v_User v JOIN Users u ON u.user_id = v.UserId
           WHERE u.isdeleted = 0 AND (COALESCE(status, 0) = 0 OR v.userstatus = status)
             AND (COALESCE(filterString, '') = '' OR v.username LIKE CONCAT('%', filterString, '%')
                  OR v.email LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT v.* FROM v_User v JOIN Users u ON u.user_id = v.UserId
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT v.UserId AS x_key FROM v_User v JOIN Users u ON u.user_id = v.UserId
   WHERE u.isdeleted = 0 AND (COALESCE(status, 0) = 0 OR v.userstatus = status)
     AND (COALESCE(filterString, '') = '' OR v.username LIKE CONCAT('%', filterString, '%')
-         OR v.email LIKE CONCAT('%', filterString, '%'))
-  ORDER BY v.username
-  LIMIT l_rows OFFSET l_offset;
+         OR v.email LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_User', 'UserId', sortExpression, 'username', maxRows, startIndex);
   SELECT p.* FROM v_MemberProfile p JOIN Users u ON u.user_id = p.UserId
   WHERE u.isdeleted = 0 AND (COALESCE(status, 0) = 0 OR u.userstatus = status);
 END$$
@@ -2106,13 +2135,14 @@ CREATE PROCEDURE p_getMemberActivity(
   IN filterString VARCHAR(255),
   IN sortExpr VARCHAR(255))
 BEGIN
-  SELECT v.* FROM v_UserActivity v
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT v.activityid AS x_key FROM v_UserActivity v
   WHERE (COALESCE(userId, '') = '' OR v.UserId = userId)
     AND (activityCode IS NULL OR v.activitycode = activityCode)
     AND (startDate IS NULL OR v.activitywhen >= startDate)
     AND (endDate IS NULL OR v.activitywhen <= endDate)
-    AND (COALESCE(filterString, '') = '' OR v.description LIKE CONCAT('%', filterString, '%'))
-  ORDER BY v.activitywhen DESC, v.activityid DESC;
+    AND (COALESCE(filterString, '') = '' OR v.description LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_UserActivity', 'activityid', sortExpr, 'activitywhen DESC, activityid DESC', 0, 0);
 END$$
 
 -- UserActivity, Territory, RepUser; activity since asOfDate (all when NULL)
@@ -2180,7 +2210,7 @@ BEGIN
   WHERE q.quoterequestid = quoteRequestId;
 END$$
 
--- QuoteRequest (one page) + the count of matching requests; ordered by id (sortDesc: newest first)
+-- QuoteRequest (one page) + the count of matching requests; ordered by sortBy (by id when it names no column), descending with sortDesc
 CREATE PROCEDURE p_getQuoteRequestsBySearch(
   IN userId CHAR(15),
   IN quoteRequestIdFilter VARCHAR(50),
@@ -2192,20 +2222,19 @@ CREATE PROCEDURE p_getQuoteRequestsBySearch(
   IN sortDesc TINYINT,
   OUT virtualResultCount INT)
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SET virtualResultCount = (SELECT COUNT(*) FROM v_QuoteRequest v
     WHERE (COALESCE(userId, '') = '' OR v.UserId = userId)
       AND (COALESCE(quoteRequestIdFilter, '') = '' OR CAST(v.QuoteRequestId AS CHAR) LIKE CONCAT('%', quoteRequestIdFilter, '%'))
       AND (COALESCE(quoteNumberFilter, '') = '' OR v.QuoteNumber LIKE CONCAT('%', quoteNumberFilter, '%'))
       AND (COALESCE(requestStatus, '') = '' OR v.RequestStatus = requestStatus));
-  SELECT v.* FROM v_QuoteRequest v
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT v.QuoteRequestId AS x_key FROM v_QuoteRequest v
   WHERE (COALESCE(userId, '') = '' OR v.UserId = userId)
     AND (COALESCE(quoteRequestIdFilter, '') = '' OR CAST(v.QuoteRequestId AS CHAR) LIKE CONCAT('%', quoteRequestIdFilter, '%'))
     AND (COALESCE(quoteNumberFilter, '') = '' OR v.QuoteNumber LIKE CONCAT('%', quoteNumberFilter, '%'))
-    AND (COALESCE(requestStatus, '') = '' OR v.RequestStatus = requestStatus)
-  ORDER BY IF(COALESCE(sortDesc, 0) <> 0, -v.QuoteRequestId, v.QuoteRequestId)
-  LIMIT l_rows OFFSET l_offset;
+    AND (COALESCE(requestStatus, '') = '' OR v.RequestStatus = requestStatus);
+  CALL x_selectSorted('v_QuoteRequest', 'QuoteRequestId', CONCAT(COALESCE(sortBy, ''), IF(COALESCE(sortDesc, 0) <> 0, ' DESC', '')),
+    IF(COALESCE(sortDesc, 0) <> 0, 'QuoteRequestId DESC', 'QuoteRequestId'), maxRows, startIndex);
 END$$
 
 -- QuoteRequest of that user; accessError when the request belongs to someone else
@@ -2239,15 +2268,13 @@ CREATE PROCEDURE p_getProcessConfigurationsByUser(
   IN sortExpression VARCHAR(255),
   IN filterString VARCHAR(255))
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_ProcessConfiguration v WHERE v.UserId = userId AND v.processconfigurationisdeleted = 0) AS RecordCount,
          (SELECT COUNT(*) FROM v_ProcessConfiguration v WHERE v.UserId = userId AND v.processconfigurationisdeleted = 0
             AND (COALESCE(filterString, '') = '' OR v.processconfigurationname LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT v.* FROM v_ProcessConfiguration v
-  WHERE v.UserId = userId AND v.processconfigurationisdeleted = 0 AND (COALESCE(filterString, '') = '' OR v.processconfigurationname LIKE CONCAT('%', filterString, '%'))
-  ORDER BY v.processconfigurationname, v.ProcessConfigurationId
-  LIMIT l_rows OFFSET l_offset;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT v.ProcessConfigurationId AS x_key FROM v_ProcessConfiguration v
+  WHERE v.UserId = userId AND v.processconfigurationisdeleted = 0 AND (COALESCE(filterString, '') = '' OR v.processconfigurationname LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_ProcessConfiguration', 'ProcessConfigurationId', sortExpression, 'processconfigurationname, ProcessConfigurationId', maxRows, startIndex);
 END$$
 
 -- ProcessConfiguration (ids and names)
@@ -2407,14 +2434,12 @@ CREATE PROCEDURE p_getThermowellDesignConfigurationsByUser(
   IN filterString VARCHAR(255),
   IN viewProjects INT)
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_ThermowellDesignConfiguration v WHERE v.UserId = userId AND v.thermowelldesignconfigurationisdeleted = 0 AND (COALESCE(viewProjects, 0) <> 0 OR v.thermowelldesignprojectid IS NULL)) AS RecordCount,
          (SELECT COUNT(*) FROM v_ThermowellDesignConfiguration v WHERE v.UserId = userId AND v.thermowelldesignconfigurationisdeleted = 0 AND (COALESCE(viewProjects, 0) <> 0 OR v.thermowelldesignprojectid IS NULL) AND (COALESCE(filterString, '') = '' OR v.thermowelldesignconfigurationname LIKE CONCAT('%', filterString, '%') OR v.jmspartnumber LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT v.* FROM v_ThermowellDesignConfiguration v
-  WHERE v.UserId = userId AND v.thermowelldesignconfigurationisdeleted = 0 AND (COALESCE(viewProjects, 0) <> 0 OR v.thermowelldesignprojectid IS NULL) AND (COALESCE(filterString, '') = '' OR v.thermowelldesignconfigurationname LIKE CONCAT('%', filterString, '%') OR v.jmspartnumber LIKE CONCAT('%', filterString, '%'))
-  ORDER BY v.thermowelldesignconfigurationname, v.ThermowellDesignConfigurationId
-  LIMIT l_rows OFFSET l_offset;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT v.ThermowellDesignConfigurationId AS x_key FROM v_ThermowellDesignConfiguration v
+  WHERE v.UserId = userId AND v.thermowelldesignconfigurationisdeleted = 0 AND (COALESCE(viewProjects, 0) <> 0 OR v.thermowelldesignprojectid IS NULL) AND (COALESCE(filterString, '') = '' OR v.thermowelldesignconfigurationname LIKE CONCAT('%', filterString, '%') OR v.jmspartnumber LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_ThermowellDesignConfiguration', 'ThermowellDesignConfigurationId', sortExpression, 'thermowelldesignconfigurationname, ThermowellDesignConfigurationId', maxRows, startIndex);
 END$$
 
 -- ThermowellDesignConfiguration (ids and names)
@@ -2970,9 +2995,10 @@ CREATE PROCEDURE p_getThermowellDesignProjects(
   IN filterString VARCHAR(255),
   IN sortExpression VARCHAR(255))
 BEGIN
-  SELECT p.* FROM v_ThermowellDesignProject p
-  WHERE p.thermowelldesignprojectisdeleted = 0 AND (COALESCE(filterString, '') = '' OR p.thermowelldesignprojectname LIKE CONCAT('%', filterString, '%'))
-  ORDER BY p.thermowelldesignprojectname, p.ThermowellDesignProjectId;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT p.ThermowellDesignProjectId AS x_key FROM v_ThermowellDesignProject p
+  WHERE p.thermowelldesignprojectisdeleted = 0 AND (COALESCE(filterString, '') = '' OR p.thermowelldesignprojectname LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_ThermowellDesignProject', 'ThermowellDesignProjectId', sortExpression, 'thermowelldesignprojectname, ThermowellDesignProjectId', 0, 0);
 END$$
 
 -- ThermowellDesignProject
@@ -2989,14 +3015,12 @@ CREATE PROCEDURE p_getThermowellDesignProjectsByUser(
   IN sortExpression VARCHAR(255),
   IN filterString VARCHAR(255))
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_ThermowellDesignProject p WHERE p.UserId = userId AND p.thermowelldesignprojectisdeleted = 0) AS RecordCount,
          (SELECT COUNT(*) FROM v_ThermowellDesignProject p WHERE p.UserId = userId AND p.thermowelldesignprojectisdeleted = 0 AND (COALESCE(filterString, '') = '' OR p.thermowelldesignprojectname LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT p.* FROM v_ThermowellDesignProject p
-  WHERE p.UserId = userId AND p.thermowelldesignprojectisdeleted = 0 AND (COALESCE(filterString, '') = '' OR p.thermowelldesignprojectname LIKE CONCAT('%', filterString, '%'))
-  ORDER BY p.thermowelldesignprojectname, p.ThermowellDesignProjectId
-  LIMIT l_rows OFFSET l_offset;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT p.ThermowellDesignProjectId AS x_key FROM v_ThermowellDesignProject p
+  WHERE p.UserId = userId AND p.thermowelldesignprojectisdeleted = 0 AND (COALESCE(filterString, '') = '' OR p.thermowelldesignprojectname LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_ThermowellDesignProject', 'ThermowellDesignProjectId', sortExpression, 'thermowelldesignprojectname, ThermowellDesignProjectId', maxRows, startIndex);
 END$$
 
 -- ThermowellDesignProject (ids and names)
@@ -3274,15 +3298,13 @@ CREATE PROCEDURE p_getQuoteRequestsByUser(
   IN sortExpression VARCHAR(255),
   IN filterString VARCHAR(255))
 BEGIN
-  DECLARE l_offset INT DEFAULT GREATEST(COALESCE(startIndex, 0), 0);
-  DECLARE l_rows INT DEFAULT IF(COALESCE(maxRows, 0) > 0, maxRows, 2147483647);
   SELECT (SELECT COUNT(*) FROM v_TDQuoteRequest q WHERE q.QuoteRequestUserId = userId AND q.quoterequestisdeleted = 0) AS RecordCount,
          (SELECT COUNT(*) FROM v_TDQuoteRequest q WHERE q.QuoteRequestUserId = userId AND q.quoterequestisdeleted = 0
             AND (COALESCE(filterString, '') = '' OR q.companyname LIKE CONCAT('%', filterString, '%') OR q.contactname LIKE CONCAT('%', filterString, '%'))) AS VirtualCount;
-  SELECT q.* FROM v_TDQuoteRequest q
-  WHERE q.QuoteRequestUserId = userId AND q.quoterequestisdeleted = 0 AND (COALESCE(filterString, '') = '' OR q.companyname LIKE CONCAT('%', filterString, '%') OR q.contactname LIKE CONCAT('%', filterString, '%'))
-  ORDER BY q.quoterequestcreatedwhen DESC, q.QuoteRequestId
-  LIMIT l_rows OFFSET l_offset;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT q.QuoteRequestId AS x_key FROM v_TDQuoteRequest q
+  WHERE q.QuoteRequestUserId = userId AND q.quoterequestisdeleted = 0 AND (COALESCE(filterString, '') = '' OR q.companyname LIKE CONCAT('%', filterString, '%') OR q.contactname LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_TDQuoteRequest', 'QuoteRequestId', sortExpression, 'quoterequestcreatedwhen DESC, QuoteRequestId', maxRows, startIndex);
 END$$
 
 CREATE PROCEDURE p_updateQuoteRequestForSwiftyCalc(
@@ -3520,9 +3542,10 @@ CREATE PROCEDURE p_getAssembliesForSwiftyDraw(
   IN filterString VARCHAR(255),
   IN sortExpression VARCHAR(255))
 BEGIN
-  SELECT a.* FROM v_Assembly a
-  WHERE a.User_Id = ownerUserId AND (COALESCE(filterString, '') = '' OR a.AssemblyName LIKE CONCAT('%', filterString, '%'))
-  ORDER BY a.Assembly_UpdatedWhen DESC, a.AssemblyId DESC;
+  DROP TEMPORARY TABLE IF EXISTS t_sorted;
+  CREATE TEMPORARY TABLE t_sorted AS SELECT a.AssemblyId AS x_key FROM v_Assembly a
+  WHERE a.User_Id = ownerUserId AND (COALESCE(filterString, '') = '' OR a.AssemblyName LIKE CONCAT('%', filterString, '%'));
+  CALL x_selectSorted('v_Assembly', 'AssemblyId', sortExpression, 'Assembly_UpdatedWhen DESC, AssemblyId DESC', 0, 0);
 END$$
 
 -- Assembly, AssemblyDrawing, then Thermowell (WELL), Thermowell + Sensor (WELL_SENSOR) or Sensor (SENSOR)

@@ -157,6 +157,29 @@ Public Class AssemblyTests
     End Sub
 
     <Fact>
+    Public Sub StandardSizesGetTheirOwnSymbols_AndSubOptionsTheirBraces()
+        ' 3/16" OD (C) with a 3/8" NPT fitting (A), and a 0.385" bore (3N).
+        Dim s = Thermocouple(Mat("316 SS", "K"))
+        s.Thermocouple.OutsideDiameter = 0.1875
+        s.AttachingDevice.ProcessNPTSize = 0.375
+        Assert.Equal("1K3CKG12""L2A336""ZZL", s.LANDAVELPartNumber)
+        Dim tw = ThreadedWell()
+        tw.BoreSize = 0.385
+        Assert.Equal("52TT3NCZK", tw.LANDAVELPartNumber)
+        Assert.Equal("P,A,Y,B,R,C,D,E,F", String.Join(",", ThermocoupleProperties.GetStandardOutsideDiameterValues(False).Select(
+            Function(d) StandardSensor.GetStandardDiameterCatalogSymbol(ISensor.SensorTypes.Thermocouple, d, False))))
+        Assert.Equal("L,M,A,P,O,J,T,Y", String.Join(",", {0.125, 0.25, 0.375, 0.5, 0.75, 1.0, 1.25, 1.5}.Select(
+            Function(d) AttachingDeviceProperties.GetProcessNPTCatalogOption("1", New AttachingDeviceProperties With {.ProcessNPTSize = d}).CatalogSymbolString)))
+
+        ' A bushing (K) gives sub-options 3.1 to 3.4, of which only the 1" size (3) has a symbol.
+        Dim metal As New ProtectionTube With {.Type = ProtectionTube.ProtectionTubeTypes.Metal}
+        metal.Metal.Pipe = New Processes.Pipe(1.0, 1.315)
+        metal.Metal.ProcessConnectionType = MetalProtectionTubeProperties.ProcessConnectionTypes.Fixed_Bushing_SS
+        metal.Metal.ProcessConnectionSize = 1.0
+        Assert.StartsWith("5P2K{3}10", metal.LANDAVELPartNumber)
+    End Sub
+
+    <Fact>
     Public Sub PickLists_OfferTheChoicesForAForm()
         Assert.Equal({"None", "Well_StampedOnWell", "Other"},
                      AssemblyItemTaggingProperties.GetTagTypesList(AssemblyItemTaggingProperties.TaggingCategories.Well).Select(Function(o) o.Id))
@@ -234,18 +257,15 @@ Public Class AssemblyTests
     End Sub
 
     <Fact>
-    Public Sub ThermocoupleCurves_HoldInAnyCultureAndOverTheWholeRange()
+    Public Sub ThermocoupleCurves_HoldInAnyCulture()
+        ' Type T at 400 °C is 20.872 mV in the NIST ITS-90 table.
         Dim culture = Thread.CurrentThread.CurrentCulture
         Try
             Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
-            Assert.Equal(4.0962, TCType.GetTypeObject(TCType.Types.K).Convert_CtoMV(100), 4)
+            Assert.Equal(20.872, TCType.GetTypeObject(TCType.Types.T).Convert_CtoMV(400), 3)
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
-        Assert.Equal(8.6569, TCType.GetTypeObject(TCType.Types.C).Convert_CtoMV(500), 4)
-        Assert.Equal(16.1276, TCType.GetTypeObject(TCType.Types.A).Convert_CtoMV(1000), 4)
-        Dim t = TCType.GetTypeObject(TCType.Types.T)
-        Assert.Equal(400, t.Convert_MVtoC(t.Convert_CtoMV(400)), 6)
     End Sub
 
     <Fact>

@@ -81,6 +81,19 @@ Public Class Data2Tests
     End Sub
 
     <Fact>
+    Public Sub Lists_FollowTheSortExpression_ThenPage()
+        Dim user = NewUser()
+        Dim ids = {SaveProcess(user), SaveProcess(user), SaveProcess(user)}
+        Dim read = Function(sort As String, rows As Integer) db.GetProcessConfigurationsByUser(user, 0, rows, sort, "").Items.Select(Function(c) c.Id).ToList()
+        Dim ascending = read("ProcessConfigurationId", 0)
+        Assert.Equal(ids.OrderBy(Function(i) i, StringComparer.Ordinal), ascending)
+        Assert.Equal(Enumerable.Reverse(ascending), read("ProcessConfigurationId DESC", 0))
+        Assert.Equal(Enumerable.Reverse(ascending).Take(2), read("ProcessConfigurationId DESC", 2))
+        ' Text that names no column keeps the default order (name, then id).
+        Assert.Equal(ascending, read("1; DROP TABLE ProcessConfigurations DESC", 0))
+    End Sub
+
+    <Fact>
     Public Sub ThermowellDesign_IsSavedWithSensorTagsAndProcess_AndReadBack()
         Dim user = NewUser()
         Dim ar = db.UpdateThermowellDesignConfiguration(NewDesign(user, SaveProcess(user)), user)

@@ -194,7 +194,7 @@ Public Class DrawingTests
         Dim tube = DrawingHelper.GetImage_ProtectionTube_Inset(1, 1900, NewTube(), ds)
         Assert.Equal(1900, tube.Width)
         ' Only metal and ceramic tubes have a table.
-        Assert.ThrowsAny(Of Exception)(Function() DrawingHelper.GetImage_ProtectionTube_Inset(1, 1900, New ProtectionTube(), ds))
+        Assert.Equal("Protection Tube Type Unknown", Assert.Throws(Of Exception)(Function() DrawingHelper.GetImage_ProtectionTube_Inset(1, 1900, New ProtectionTube(), ds)).Message)
     End Sub
 
     <Fact>

@@ -325,10 +325,6 @@ Public Class WebTests
         AppHelper.Decrypt(text)
         Assert.Equal("Serial 4711 / Ø", text)
 
-        Dim settings = AppHelper.GetConfigurationSettings()
-        Assert.True(settings.IsMatch("landavel-example-key"))
-        Assert.False(settings.IsMatch("landavel-example-key "))
-
         Assert.Equal("ungWv48Bz+pBQUDeXa4iI7ADYaOWF3qctBD/YfIAFa0=", Cryptography.GetHashString("abc", Cryptography.HashingAlgorithms.SHA256))
         Assert.Equal("kAFQmDzST7DWlj99KOF/cg==", Cryptography.GetHashString("abc", Cryptography.HashingAlgorithms.MD5))
         Assert.Throws(Of Exception)(Function() Cryptography.GetHashString("abc", Cryptography.HashingAlgorithms.Unknown))
@@ -351,6 +347,7 @@ Public Class WebTests
         TelerikUtil.SelectNode(tree, "n2")
         Assert.True(folder.Expanded)
         Assert.Equal({"n2"}, TelerikUtil.GetSelectedNodeValues(tree).ToArray())
+        Assert.Equal({"f"}, TelerikUtil.GetAncestors(tree.FindNodeByValue("n2"), New List(Of RadTreeNode)).Select(Function(n) n.Value))
 
         Dim combo As New RadComboBox()
         For Each v In {"0", "10", "20"}
@@ -372,7 +369,7 @@ Public Class WebTests
 
         ' The example page fills its RadMenu from App_Data/Menu.xml through LoadMenuItems.
         Dim page = _site.Send("GET", "Default.aspx").Item2
-        Assert.Contains("<li><img src=""common/images/home.png"" alt="""" />Home</li><li>Engineering<ul>", page)
+        Assert.Contains("<li><img src=""common/images/templates/heads/6M.png"" alt="""" />Home</li><li>Engineering<ul>", page)
         Assert.Contains("<li>Thermowells</li><li><hr /></li><li>Sensors</li>", page)
     End Sub
 

@@ -93,7 +93,7 @@ Public NotInheritable Class TelerikUtil
     ''' </summary>
     Public Shared Function GetAncestors(ByVal node As RadTreeNode, ByVal currentList As List(Of RadTreeNode)) As List(Of RadTreeNode)
 
-        If node IsNot Nothing Then
+        If node IsNot Nothing AndAlso Not TypeOf node.Parent Is RadTreeView Then
             If node.Parent IsNot Nothing Then
                 currentList.Add(CType(node.Parent, RadTreeNode))
             End If

@@ -115,26 +115,30 @@ Namespace Shenker.Library.Utilities
             Return String.Join(delimiter, values.Select(Function(v) v.ToString(Globalization.CultureInfo.InvariantCulture)))
         End Function
 
-        ''' <summary>Text before the first marker (or the last, with fromLast), or the whole text when the marker is absent.</summary>
-        Public Function LeftTo(value As String, marker As String, Optional fromLast As Boolean = False) As String
+        ''' <summary>Text before the first marker (ending with the marker, with includeMarker), or the whole text when the marker is absent.</summary>
+        Public Function LeftTo(value As String, marker As String, Optional includeMarker As Boolean = False) As String
             If value Is Nothing Then Return String.Empty
-            Dim i = If(fromLast, value.LastIndexOf(marker, StringComparison.Ordinal), value.IndexOf(marker, StringComparison.Ordinal))
-            Return If(i < 0, value, value.Substring(0, i))
+            Dim i = value.IndexOf(marker, StringComparison.Ordinal)
+            Return If(i < 0, value, value.Substring(0, i + If(includeMarker, marker.Length, 0)))
         End Function
 
         Public Function LeftToLast(value As String, marker As String) As String
-            Return LeftTo(value, marker, True)
+            If value Is Nothing Then Return String.Empty
+            Dim i = value.LastIndexOf(marker, StringComparison.Ordinal)
+            Return If(i < 0, value, value.Substring(0, i))
         End Function
 
-        ''' <summary>Text after the first marker (or the last, with fromLast), or the whole text when the marker is absent.</summary>
-        Public Function RightFrom(value As String, marker As String, Optional fromLast As Boolean = False) As String
+        ''' <summary>Text after the first marker (starting with the marker, with includeMarker), or the whole text when the marker is absent.</summary>
+        Public Function RightFrom(value As String, marker As String, Optional includeMarker As Boolean = False) As String
             If value Is Nothing Then Return String.Empty
-            Dim i = If(fromLast, value.LastIndexOf(marker, StringComparison.Ordinal), value.IndexOf(marker, StringComparison.Ordinal))
-            Return If(i < 0, value, value.Substring(i + marker.Length))
+            Dim i = value.IndexOf(marker, StringComparison.Ordinal)
+            Return If(i < 0, value, value.Substring(i + If(includeMarker, 0, marker.Length)))
         End Function
 
         Public Function RightFromLast(value As String, marker As String) As String
-            Return RightFrom(value, marker, True)
+            If value Is Nothing Then Return String.Empty
+            Dim i = value.LastIndexOf(marker, StringComparison.Ordinal)
+            Return If(i < 0, value, value.Substring(i + marker.Length))
         End Function
 
         Public Function Between(value As String, startMarker As String, endMarker As String) As String

@@ -167,7 +167,7 @@ Namespace Core.Engineering.Assemblies.Sensors
 
         Public Shared Function GetProcessNPTCatalogOption(optionId As String, ad As AttachingDeviceProperties) As CatalogOption
             ' Rounded first so the exact-match symbol lookup can hit.
-            Dim size = RoundedInchesValue(ad.ProcessNPTSize)
+            Dim size = RoundedInchesValue_Precise(ad.ProcessNPTSize)
             Dim catOption = New CatalogOption(optionId)
             Dim catalogSymbol = GetProcessNPTCatalogSymbol(size)
             Dim item = New CatalogOptionItem("ProcessNPT", catalogSymbol)

@@ -721,15 +721,15 @@ Namespace Core.Engineering.Assemblies.Sensors
             'e.g. TC's use custom shape in polish tube, feed diameter through as rounded value, result TC is Round To Pass [B]
             diameter = EngineeringObject.RoundedInchesValue_Precise(diameter)
 
-            ' The diameter has already been rounded, so Contains compares the rounded value with
-            ' the list entries by exact equality. Values not in the standard list get "X".
-            Dim sensorDiameters As List(Of Double) = StandardSensor.GetStandardDiameterValues(sensorType, isSanitary)
+            ' The list entries are rounded the same way before Contains compares them by exact
+            ' equality. Values not in the standard list get "X".
+            Dim sensorDiameters As List(Of Double) = StandardSensor.GetStandardDiameterValues(sensorType, isSanitary).ConvertAll(AddressOf EngineeringObject.RoundedInchesValue_Precise)
 
             'If standard...
             If sensorDiameters.Contains(diameter) Then
 
-                ' Matching is exact equality on doubles. 0.313 and 0.188 sit beside 0.3125 and
-                ' 0.1875 so that either rounded form gives the same symbol. The first matching
+                ' Matching is exact equality on doubles. 0.313, 0.188 and 0.063 sit beside 0.3125,
+                ' 0.1875 and 0.0625 so that either rounded form gives the same symbol. The first matching
                 ' Case wins.
                 Select Case diameter
 
@@ -754,7 +754,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                     Case 0.125
                         Return "D"
 
-                    Case 0.0625
+                    Case 0.0625, 0.063
                         Return "E"
 
                     Case 0.04

@@ -696,7 +696,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 #Region "Catalog"
         Shared Function GetBoreSizeCatalogSymbol(ByVal well As Thermowell) As String
             Dim sVal As String = "X"
-            Dim dSize As Double = RoundedInchesValue(well.BoreSize)
+            Dim dSize As Double = RoundedInchesValue_Precise(well.BoreSize)
             ' Only 0.26 ("2") and 0.385 ("3") have codes; any other rounded bore is "X". An NPT
             ' sensor connection appends "N", e.g. "2N" or "XN". "XN" still contains "X", so the
             ' option adds the bore size as its description.

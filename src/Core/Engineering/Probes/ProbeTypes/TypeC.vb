@@ -5,9 +5,9 @@ Namespace Core.Engineering.Probes.ProbeTypes
 
 
         Public Sub New()
-            ' Hard and practical limits are both 0 to 2500 degC, from the first range's start.
-            ' Convert_CtoMV rejects anything outside that span.
-            MyBase.New(Types.C, "Type C", "Tungsten(5%)-Rhenium / Tungsten(26%)-Rhenium", 0, 2500)
+            ' Hard and practical limits are both 1000 to 2500 degC. Convert_CtoMV rejects anything
+            ' outside that span.
+            MyBase.New(Types.C, "Type C", "Tungsten(5%)-Rhenium / Tungsten(26%)-Rhenium", 1000, 2500)
             Me.AltDescription = "Tungsten-5% Rhenium & Tungsten-26% Rhenium"
             Me.BuildRanges()
         End Sub
