@@ -177,6 +177,8 @@ Public Class AssemblyTests
         metal.Metal.ProcessConnectionType = MetalProtectionTubeProperties.ProcessConnectionTypes.Fixed_Bushing_SS
         metal.Metal.ProcessConnectionSize = 1.0
         Assert.StartsWith("5P2K{3}10", metal.LANDAVELPartNumber)
+        metal.Metal.Pipe = New Processes.Pipe(0.125, 0.405)
+        Assert.Equal("18", MetalProtectionTubeProperties.GetPipeSizeCatalogSymbol(metal.Metal, New List(Of String)))
     End Sub
 
     <Fact>

@@ -594,7 +594,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 		  ByRef details As List(Of String)
 		) As String
 
-			Dim rndVal As Double = RoundedInchesValue(mpt.Pipe.Size)
+			Dim rndVal As Double = RoundedInchesValue_Precise(mpt.Pipe.Size)
 
 			Dim catalogSymbol As String = "X"
 			Select Case rndVal
