@@ -2879,7 +2879,7 @@ BEGIN
   SET Error = 0;
 END$$
 
--- one matching sensor per listed thermowell configuration (listed by New_Id); newIds = the sensor ids joined with '|'
+-- p_updateMatchingSensorConfigurations for the thermowell configurations listed by New_Id
 CREATE PROCEDURE p_updateMatchingSensorConfigurationsByNewId(
   IN newConfigIds TEXT,
   IN userId CHAR(15),
@@ -2920,27 +2920,10 @@ CREATE PROCEDURE p_updateMatchingSensorConfigurationsByNewId(
   OUT Error INT,
   OUT newIds TEXT)
 BEGIN
-  DECLARE l_done INT DEFAULT 0;
-  DECLARE l_twid CHAR(15);
-  DECLARE l_msid CHAR(15);
-  DECLARE l_cur CURSOR FOR
-    SELECT c.configurationid FROM ThermowellDesignConfigurations c
-    WHERE FIND_IN_SET(c.New_Id, REPLACE(newConfigIds, delimiter, ',')) > 0 ORDER BY c.New_Id;
-  DECLARE CONTINUE HANDLER FOR NOT FOUND SET l_done = 1;
-  DECLARE EXIT HANDLER FOR SQLEXCEPTION SET Error = 1;
-  SET newIds = NULL;
-  OPEN l_cur;
-  l_loop: LOOP
-    FETCH l_cur INTO l_twid;
-    IF l_done = 1 THEN
-      LEAVE l_loop;
-    END IF;
-    SET l_msid = NULL;
-    CALL x_saveMatchingSensorConfiguration(l_msid, l_twid, userId, landavelPartNumber, landavelSparePartNumber, coldEndTermination, breakawayChain, exUnion, transmitterPartNumber, sheathMaterial, sheathMaterialOther, sensorType, attachingDevice, leadwire, elementType, tcType, tcLimitsOfError, tcMeasuringJunction, rtdTolerance, rtdElementConstruction, rtdWireConfiguration, customAssemblyDesign, customAssemblyLength, customAssemblyMaterial, customAssemblyPressureRating, customAssemblySpringAttachingDevice, customAssemblyCompressionFitting, bimetalBrand, bimetalDialStyle, bimetalDialSize, bimetalConnectionStyle, bimetalStemLength, bimetalOptions, bimetalMeasurementUnit, bimetalTempRange, actionBy);
-    SET newIds = CONCAT_WS('|', newIds, l_msid);
-  END LOOP;
-  CLOSE l_cur;
-  SET Error = 0;
+  DECLARE l_ids TEXT;
+  SELECT GROUP_CONCAT(c.configurationid ORDER BY c.New_Id) INTO l_ids FROM ThermowellDesignConfigurations c
+  WHERE FIND_IN_SET(c.New_Id, REPLACE(newConfigIds, delimiter, ',')) > 0;
+  CALL p_updateMatchingSensorConfigurations(l_ids, userId, landavelPartNumber, landavelSparePartNumber, coldEndTermination, breakawayChain, exUnion, transmitterPartNumber, sheathMaterial, sheathMaterialOther, sensorType, attachingDevice, leadwire, elementType, tcType, tcLimitsOfError, tcMeasuringJunction, rtdTolerance, rtdElementConstruction, rtdWireConfiguration, customAssemblyDesign, customAssemblyLength, customAssemblyMaterial, customAssemblyPressureRating, customAssemblySpringAttachingDevice, customAssemblyCompressionFitting, bimetalBrand, bimetalDialStyle, bimetalDialSize, bimetalConnectionStyle, bimetalStemLength, bimetalOptions, bimetalMeasurementUnit, bimetalTempRange, actionBy, ',', Error, newIds);
 END$$
 
 -- ThermowellDesignProject[, ThermowellDesignConfiguration]
