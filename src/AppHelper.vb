@@ -123,9 +123,10 @@ Public NotInheritable Class AppHelper
 			If Not Directory.Exists(physicalPath) Then Directory.CreateDirectory(physicalPath)
 			'Store the file only if it does not already exist
 			If Not System.IO.File.Exists(physicalPath & "/" & file.FullName) Then
-				Dim stream As New FileStream(physicalPath & "/" & file.FullName, FileMode.Create)
-				stream.Write(file.BinaryContent, 0, file.BinaryContent.Length)
-				stream.Close()
+				Using stream As New FileStream(physicalPath & "/" & file.FullName, FileMode.Create)
+					stream.Write(file.BinaryContent, 0, file.BinaryContent.Length)
+					stream.Close()
+				End Using
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Complete))
 			Else
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Error, "The file already exists in the destination folder: " & file.FullName))
@@ -146,9 +147,10 @@ Public NotInheritable Class AppHelper
 			If Not Directory.Exists(physicalPath) Then Directory.CreateDirectory(physicalPath)
 			'Store the file only if it does not already exist
 			If Not File.Exists(physicalPath & "/" & fileName) Then
-				Dim stream As New FileStream(physicalPath & "/" & fileName, FileMode.Create)
-				ms.WriteTo(stream)
-				stream.Close()
+				Using stream As New FileStream(physicalPath & "/" & fileName, FileMode.Create)
+					ms.WriteTo(stream)
+					stream.Close()
+				End Using
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Complete))
 			Else
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Error, "The file already exists in the destination: " & fileName))
@@ -473,6 +475,7 @@ Public NotInheritable Class AppHelper
 		thermowell.Height = twImg.Height
 		thermowell.Width = twImg.Width
 		twImg.Dispose()
+		plugImg.Dispose()
 	End Sub
 
 	''' <summary>
@@ -742,7 +745,10 @@ Public NotInheritable Class AppHelper
 					Else
 						unionImgPath = String.Format(unionImgPath, "nu", transition)
 					End If
-				Case ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_Nipple_SS_1_16In, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_Nipple_Brass_1_16In, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_8in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_4in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_2in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_3_4in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_1in_Brass
+				Case ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_Nipple_SS_1_16In, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_Nipple_Brass_1_16In
+					unionImgPath = String.Format(unionImgPath, "nun", transition)
+				Case ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_8in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_4in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_2_2in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_3_4in_Brass, ProbeConfiguration.AttachingDeviceTypes.Nipple_Union_1in_Brass
+					unionImgPath = String.Format(unionImgPath, "nu", transition)
 
 			End Select
 
@@ -863,8 +869,8 @@ Public NotInheritable Class AppHelper
 				Exit For
 			End If
 		Next
-		'verify if the tagNumber will be fixed always with 1 column user can still make it larger if it wants 
-		boxWidth = If(boxWidth = 0, tagNumberBoxWidth, (numberOfColumnsForTagNumbers * tagNumberBoxWidth))
+		'the box spans every column of tag numbers
+		boxWidth = numberOfColumnsForTagNumbers * tagNumberBoxWidth
 
 		' The height is for the rows in the fullest column. Example: 23 tags, 10 per column,
 		' ratio 1 gives 10 * 30 + 5 = 305.
@@ -1067,6 +1073,9 @@ Public NotInheritable Class AppHelper
 		Dim statementBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "StatementBox", strokeColor, borderThickness, String.Empty, String.Empty, 0.0F, ContentAlignment.MiddleCenter, statementBoxHeight, boxWidth, bottomSectionBox.X, customerNameBox.Y - (statementBoxHeight - borderThickness))
 		boxHeight = boxHeight + statementBox.Height
 		Dim finalStatementImage As ImageElement = CreateImageElementFromFile(nidDrawing, "StatementImage", bigImageStatement, statementBox.X + borderThickness, statementBox.Y + (2 * borderThickness))
+		imageStatement.Dispose()
+		imageTolerances.Dispose()
+		imageCard.Dispose()
 	End Sub
 
 	Public Shared Sub GenerateThermowellInfoBox(ByRef nidDrawing As ImageDraw, ByVal landavelDwg As LANDAVELDrawing, ByVal dpi As Integer, ratio As Integer, ByRef boxWidth As Integer, ByRef boxHeight As Integer, borderThickness As Integer, strokeColor As Color, headerFillColor As Color, fontName As String, x As Integer, bottomY As Integer, twConfig As ThermowellDesignConfiguration)
@@ -1443,7 +1452,7 @@ Public NotInheritable Class AppHelper
 		notesLabel.Font.Bold = True
 
 		' The note width reuses the part number width so both values align.
-		Dim notesText As TextElement = CreateTextElement(nidDrawing, "SensorNote", sensor.Note, fontName, caseLabelFontSize, ContentAlignment.MiddleLeft, rowHeight, headerBox.Width - landavelPartNumber.Width, labelLineV.X + textBoxPaddingY, notesLabel.Y)
+		Dim notesText As TextElement = CreateTextElement(nidDrawing, "SensorNote", sensor.Note, fontName, caseLabelFontSize, ContentAlignment.MiddleLeft, rowHeight, landavelPartNumber.Width, labelLineV.X + textBoxPaddingY, notesLabel.Y)
 		notesText.Multiline = True
 
 	End Sub

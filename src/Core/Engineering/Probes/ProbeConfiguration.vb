@@ -133,7 +133,7 @@ Namespace Core.Engineering.Probes
 
             CustomNippleUnion = 100
 
-            ' Brass and 1/16" nipple-union devices (the legacy sheet in AppHelper draws no union for them)
+            ' Brass and 1/16" nipple-union devices
             Nipple_Union_Nipple_SS_1_16In = 101
             Nipple_Union_Nipple_Brass_1_16In
             Nipple_Union_2_8in_Brass
