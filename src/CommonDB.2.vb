@@ -62,6 +62,7 @@ Partial Public Class CommonDB
             ' AppHelper lookup for the same abbreviation.
             HydrateStateProvince(.State, dr, prefix)
             .State = AppHelper.GetStateProvince(Trim(DBUtil.CheckFieldForNull(dr, prefix & "stateabbreviation", String.Empty)))
+            .PostalCode = Trim(DBUtil.Decode(DBUtil.CheckFieldForNull(dr, prefix & "postalcode", String.Empty)))
             .ZipCode = New USZipcode(.PostalCode)
         End With
 
