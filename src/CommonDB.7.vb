@@ -353,7 +353,7 @@ Partial Public Class CommonDB
         db.AddInParameter(cmd, "@rtdWireConfiguration", DbType.String, s.RTDWireConfigurationType.ToString)
         ' A Double.MaxValue in MaxTempAtTip.Second marks no limit, so that value is not passed
         ' on as the temperature.
-        db.AddInParameter(cmd, "@maxTempAtTipC", DbType.Double, If(s.MaxTempAtTip.Second < Double.MaxValue, s.MaxTempAtTip.Second, Nothing))
+        db.AddInParameter(cmd, "@maxTempAtTipC", DbType.Double, If(s.MaxTempAtTip.Second < Double.MaxValue, CObj(s.MaxTempAtTip.Second), DBNull.Value))
         db.AddInParameter(cmd, "@landavelPartNumber", DbType.String, s.LANDAVELPartNumber)
         db.AddInParameter(cmd, "@landavelPartNumber_Internal", DbType.String, s.GetAttributeString("InternalLANDAVELPartNumber", s.LANDAVELPartNumber))
         db.AddInParameter(cmd, "@landavelPartNumber_Spare", DbType.String, s.GetAttributeString("InternalLANDAVELPartNumber_Spare", s.LANDAVELSparePartNumber))
