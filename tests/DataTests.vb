@@ -176,6 +176,8 @@ Public Class DataTests
         Dim last = cdb.GetMemberProfileAddressLastUsed(cdb.GetMemberProfileAddresses(m.Id), "Quote")
         Assert.Equal("Plant", last.Name)
         Assert.Equal("Plant|410 Mill Ave|Peoria, IL 61602", CStr(last("|")))
+        ' With no city the block still builds, and a foreign country comes last.
+        Assert.Equal("Plant|410 Mill Ave|, 10115|Germany", CStr(New AddressInfo With {.Name = "Plant", .Address = "410 Mill Ave", .PostalCode = "10115", .Country = "DE"}("|")))
         Assert.Equal("Home", cdb.GetMemberProfileAddressLastUsed(cdb.GetMemberProfileAddresses(m.Id), "Invoice").Name)
     End Sub
 

@@ -24,6 +24,14 @@ Namespace Core
                 Dim lst As List(Of String) = New List(Of String)
                 If Not String.IsNullOrEmpty(Name) Then lst.Add(Name)
 
+                If Not String.IsNullOrEmpty(Address) Then lst.Add(Address)
+                If Not String.IsNullOrEmpty(Address2) Then lst.Add(Address2)
+
+                Dim s As String = If(City, String.Empty)
+                If Not String.IsNullOrEmpty(StateProvince) Then s += ", " & StateProvince
+                If Not String.IsNullOrEmpty(PostalCode) Then s += If(s.Contains(","), String.Empty, ",") & " " & PostalCode
+                lst.Add(s)
+
                 If Not String.IsNullOrEmpty(Country) Then
                     If Country.Length = 2 Then
                         If Country = "US" Or Country = "CA" Then
@@ -36,13 +44,6 @@ Namespace Core
                         lst.Add(Country)
                     End If
                 End If
-                If Not String.IsNullOrEmpty(Address) Then lst.Add(Address)
-                If Not String.IsNullOrEmpty(Address2) Then lst.Add(Address2)
-
-                Dim s As String = City
-                If Not String.IsNullOrEmpty(StateProvince) Then s += ", " & StateProvince
-                If Not String.IsNullOrEmpty(PostalCode) Then s += If(s.Contains(","), String.Empty, ",") & " " & PostalCode
-                lst.Add(s)
 
                 Return TextUtil.JoinFromListOfString(lst, lineDelimiter)
             End Get
