@@ -330,7 +330,7 @@ Namespace Core.Engineering.Assemblies
 
                 Dim jSets As JObject = jObj(keyPrefix & "Settings")
                 If Not jSets Is Nothing Then
-                    ._settings.FillFromObjectGraph(jSets, keyPrefix)
+                    ._settings.FillFromObjectGraph(jSets, String.Empty)
                 End If
 
                 ' Items are appended to the existing list without clearing it, so filling a
