@@ -258,11 +258,11 @@ Namespace Core.Engineering.Assemblies
             MyBase.FillFromObjectGraph(jObj, keyPrefix)
             ' Unknown is the fallback value given for a missing or unrecognised name, and None is
             ' given for TagType.
-            Me.TaggingCategory = Helper.ParseEnum(GetType(TaggingCategories), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "TaggingCategory"), TaggingCategories.Unknown)
-            Me.TagType = Helper.ParseEnum(GetType(TagTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "TagType"), TagTypes.None)
+            Me.TaggingCategory = Helper.ParseEnum(GetType(TaggingCategories), AppHelper.ParseJSONObjectValue(jObj, "TaggingCategory"), TaggingCategories.Unknown)
+            Me.TagType = Helper.ParseEnum(GetType(TagTypes), AppHelper.ParseJSONObjectValue(jObj, "TagType"), TagTypes.None)
             Me.OtherTagType = Trim(AppHelper.ParseJSONObjectValue(jObj, "OtherTagType", String.Empty))
             ' Tag numbers are appended to the current list, which is not cleared first.
-            Dim tagNumbersArray As String = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "TagNumbers", String.Empty)
+            Dim tagNumbersArray As String = AppHelper.ParseJSONObjectValue(jObj, "TagNumbers", String.Empty)
             If Not String.IsNullOrEmpty(tagNumbersArray) Then
                 For Each tagNumber As String In Newtonsoft.Json.Linq.JArray.Parse(tagNumbersArray).Values(Of String)()
                     _tagNumbers.Add(tagNumber)
