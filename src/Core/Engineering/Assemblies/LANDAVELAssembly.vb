@@ -534,6 +534,7 @@ Namespace Core.Engineering.Assemblies
 
    End Class
 
+   <Serializable()>
    Public Class TagNumber
       Inherits LANDAVELAssemblyChild
 
