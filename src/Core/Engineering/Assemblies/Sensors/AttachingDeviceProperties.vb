@@ -64,7 +64,7 @@ Namespace Core.Engineering.Assemblies.Sensors
             ' A fresh instance has no union, so this name table covers all eight sizes whatever
             ' the caller's own configuration is.
             Dim standards = GetStandardProcessNPTSizes(New AttachingDeviceProperties)
-            If standards.ContainsValue(size) Then
+            If standards.ContainsKey(size) Then
                 For Each standard In standards
                     If standard.Key = size Then Return standard.Value
                 Next
@@ -568,6 +568,10 @@ Namespace Core.Engineering.Assemblies.Sensors
                 ElseIf rules.HasFlag(AttachingDeviceRules.DisableNone) And deviceType = AttachingDeviceTypes.None Then
                     flag = False
                 ElseIf rules.HasFlag(AttachingDeviceRules.DisableNipple) And deviceType = AttachingDeviceTypes.Nipple Then
+                    flag = False
+                ElseIf rules.HasFlag(AttachingDeviceRules.DisableWelded_Std) And deviceType = AttachingDeviceTypes.Welded_Std Then
+                    flag = False
+                ElseIf rules.HasFlag(AttachingDeviceRules.DisableSpringLoaded_Std) And deviceType = AttachingDeviceTypes.SpringLoaded_Std Then
                     flag = False
                 ElseIf rules.HasFlag(AttachingDeviceRules.DisableSpringLoaded_Nipple) And deviceType = AttachingDeviceTypes.SpringLoaded_Nipple Then
                     flag = False
