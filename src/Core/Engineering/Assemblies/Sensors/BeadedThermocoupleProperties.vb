@@ -950,7 +950,7 @@ Namespace Core.Engineering.Assemblies.Sensors
 					items.Add("L=" & EngineeringUtil.GetDimensionString_Precise(displaySettings.DimensionUnits, btc.Length) & If(displaySettings.DimensionUnits = EngineeringUtil.UnitStandards.Metric, " (" & EngineeringUtil.GetDimensionString_Precise(EngineeringUtil.UnitStandards.English, btc.Length) & ")", String.Empty))
 					' Lead wire text is only added for bare ends and spade lugs.
 					If btc.ColdEndOption = ColdEndOptions.BareEnds Or btc.ColdEndOption = ColdEndOptions.Lug_Spade Then
-						items.Add(EngineeringUtil.GetDimensionString_Precise(displaySettings.DimensionUnits, btc.LeadWireLength) & If(displaySettings.DimensionUnits = EngineeringUtil.UnitStandards.Metric, " (" & EngineeringUtil.GetDimensionString_Precise(EngineeringUtil.UnitStandards.English, btc.LeadWireLength) & ")", String.Empty) & BeadedThermocoupleProperties.GetLeadWireInsulationTypeString(btc.LeadWireInsulationType) & " LW" & If(btc.ColdEndOption = ColdEndOptions.Lug_Spade, " w/Spade Lugs", String.Empty))
+						items.Add(EngineeringUtil.GetDimensionString_Precise(displaySettings.DimensionUnits, btc.LeadWireLength) & If(displaySettings.DimensionUnits = EngineeringUtil.UnitStandards.Metric, " (" & EngineeringUtil.GetDimensionString_Precise(EngineeringUtil.UnitStandards.English, btc.LeadWireLength) & ")", String.Empty) & " " & BeadedThermocoupleProperties.GetLeadWireInsulationTypeString(btc.LeadWireInsulationType) & " LW" & If(btc.ColdEndOption = ColdEndOptions.Lug_Spade, " w/Spade Lugs", String.Empty))
 					End If
 				Else
 					items.Add("Beaded Thermocouple")
