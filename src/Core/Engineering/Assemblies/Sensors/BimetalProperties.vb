@@ -858,7 +858,7 @@ Namespace Core.Engineering.Assemblies.Sensors
         Case DialScaleTypes.Single_F
           If Not bm.DialFillType = DialFillTypes.Liquid_Silicone Then
             result.Add(New Shenker.Library.GenericObject With
-                       {.Id = "-100/100 ",
+                       {.Id = "-100/100",
                         .Name = $"-100/100{Shenker.Library.Utilities.TextUtil.SYMBOL_DEGREES}F",
                             .CustomAttributes = New Dictionary(Of Object, Object) From {{"DisableLiquidFilled", True}}})
             result.Add(New Shenker.Library.GenericObject With
