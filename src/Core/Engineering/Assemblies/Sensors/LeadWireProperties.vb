@@ -320,13 +320,13 @@ Namespace Core.Engineering.Assemblies.Sensors
         Public Overrides Sub FillFromObjectGraph(ByVal jObj As JObject, ByVal keyPrefix As String)
             MyBase.FillFromObjectGraph(jObj, keyPrefix)
             ' None is passed as the fallback when Type is missing or does not parse.
-            Me.LeadWireType = Helper.ParseEnum(GetType(LeadWireTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Type"), LeadWireTypes.None)
+            Me.LeadWireType = Helper.ParseEnum(GetType(LeadWireTypes), AppHelper.ParseJSONObjectValue(jObj, "Type"), LeadWireTypes.None)
             ' When the type is None, OtherType, Length and Stranded are not read and keep the
             ' values the object already holds.
             If LeadWireType <> [LeadWireTypes].None Then
-                LeadWireTypeOther = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "OtherType", String.Empty))
-                Length = TextUtil.ParseDbl(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Length", 0))
-                IsStranded = TextUtil.ParseBool(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Stranded", False))
+                LeadWireTypeOther = Trim(AppHelper.ParseJSONObjectValue(jObj, "OtherType", String.Empty))
+                Length = TextUtil.ParseDbl(AppHelper.ParseJSONObjectValue(jObj, "Length", 0))
+                IsStranded = TextUtil.ParseBool(AppHelper.ParseJSONObjectValue(jObj, "Stranded", False))
             End If
         End Sub
 
