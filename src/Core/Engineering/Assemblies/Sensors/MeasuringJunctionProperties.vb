@@ -484,9 +484,9 @@ Namespace Core.Engineering.Assemblies.Sensors
 
             ' A missing or unparseable Type falls back to Unknown. Description is read only for a
             ' nonzero type, so for Unknown any current description is left unchanged.
-            Me.MeasuringJunctionType = CType(Helper.ParseEnum(GetType(MeasuringJunctionTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix + "Type"), MeasuringJunctionTypes.Unknown), MeasuringJunctionTypes)
+            Me.MeasuringJunctionType = CType(Helper.ParseEnum(GetType(MeasuringJunctionTypes), AppHelper.ParseJSONObjectValue(jObj, "Type"), MeasuringJunctionTypes.Unknown), MeasuringJunctionTypes)
             If Me.MeasuringJunctionType Then
-                Me.MeasuringJunctionDescription = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix + "Description", String.Empty))
+                Me.MeasuringJunctionDescription = Trim(AppHelper.ParseJSONObjectValue(jObj, "Description", String.Empty))
             End If
 
         End Sub
