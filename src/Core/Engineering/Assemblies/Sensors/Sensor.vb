@@ -578,12 +578,11 @@ Namespace Core.Engineering.Assemblies.Sensors
         Public Property TransitionIsHighTemp As Boolean
             Get
                 If _maxTempAtTransition.HasValue Then
-                    ' Any transition limit above 500 forces this to True, whatever the stored flag
-                    ' says. The raw number is compared in its own units, so 600 DegC gives True,
-                    ' while 400 DegF with the flag unset gives False. ObjectGraph then writes the
-                    ' True, so after a reload the stored flag stays set even if the limit is later
-                    ' lowered.
-                    If _maxTempAtTransition > 500 Then Return True
+                    ' Any transition limit above 500 DegF forces this to True, whatever the stored
+                    ' flag says. The limit is converted from its own units before the comparison.
+                    ' ObjectGraph writes only the stored flag, so lowering the limit later clears
+                    ' the derived True.
+                    If EngineeringUtil.ConvertTemp(_maxTempAtTransition, _maxTempAtTransitionUnits, EngineeringUtil.TemperatureUnits.DegF) > 500 Then Return True
                 End If
                 Return _transitionIsHighTemp
             End Get
@@ -658,7 +657,7 @@ Namespace Core.Engineering.Assemblies.Sensors
                     jObj(keyPrefix & "MaxTempAtTransition") = MaxTempAtTransition.Value
                     jObj(keyPrefix & "MaxTempAtTransitionUnits") = MaxTempAtTransitionUnits.ToString
                 End If
-                If TransitionIsHighTemp Then jObj(keyPrefix & "TransitionIsHighTemp") = TransitionIsHighTemp
+                If _transitionIsHighTemp Then jObj(keyPrefix & "TransitionIsHighTemp") = _transitionIsHighTemp
 
                 If MaxTempAtColdEnd.HasValue Then
                     jObj(keyPrefix & "MaxTempAtColdEnd") = MaxTempAtColdEnd.Value
