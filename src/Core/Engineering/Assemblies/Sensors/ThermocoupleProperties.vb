@@ -258,10 +258,11 @@ Public Class ThermocoupleProperties
     End Property
     ReadOnly Property HasSheathMaterial() As Boolean
         Get
-            ' Checks only the stored sheath field, not the tube material the getter may return for
-            ' sintering.
-            If Me._sheathMaterial IsNot Nothing Then
-                Return Not String.IsNullOrEmpty(Me._sheathMaterial.Name)
+            ' Checks the material the getter returns, which is the tube material for sintering
+            ' with a known tube material.
+            Dim mat As Engineering.Materials.Material = Me.SheathMaterial
+            If mat IsNot Nothing Then
+                Return Not String.IsNullOrEmpty(mat.Name)
             Else
                 Return False
             End If
