@@ -269,9 +269,9 @@ Namespace Core.Engineering.Assemblies.Sensors
             ' A missing or unparseable Type falls back to None. OtherType is read for any type
             ' other than None, with String.Empty as the fallback, even though only Other writes
             ' it.
-            Me.TransitionType = CType(Helper.ParseEnum(GetType(TransitionTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix + "Type"), TransitionTypes.None), TransitionTypes)
+            Me.TransitionType = CType(Helper.ParseEnum(GetType(TransitionTypes), AppHelper.ParseJSONObjectValue(jObj, "Type"), TransitionTypes.None), TransitionTypes)
             If Me.TransitionType Then
-                Me.TransitionTypeOther = Trim(AppHelper.ParseJSONObjectValue(jObj, keyPrefix + "OtherType", String.Empty))
+                Me.TransitionTypeOther = Trim(AppHelper.ParseJSONObjectValue(jObj, "OtherType", String.Empty))
             End If
 
         End Sub
