@@ -802,12 +802,12 @@ Namespace Core.Engineering.Assemblies.Sensors
                 ' NaN rather than Nothing marks an unusable value.
                 Me.Span = New Tuple(Of Double?, Double?)(TextUtil.ParseDbl(strFrom, Double.NaN), TextUtil.ParseDbl(strTo, Double.NaN))
 
-                ' When Start has a value, only Start decides and End is not consulted. A NaN start
-                ' therefore leaves the span not factory-set, even when End holds a number.
-                If Me.Span.Item1.HasValue Then
-                    If Not Double.IsNaN(Me.Span.Item1.Value) Then Me.SpanAtFactory = True
-                ElseIf Me._span.Item2.HasValue Then
-                    If Not Double.IsNaN(Me.Span.Item2.Value) Then Me.SpanAtFactory = True
+                ' A usable Start marks the span as factory-set. Failing that, a usable End does so
+                ' too.
+                If Me.Span.Item1.HasValue AndAlso Not Double.IsNaN(Me.Span.Item1.Value) Then
+                    Me.SpanAtFactory = True
+                ElseIf Me._span.Item2.HasValue AndAlso Not Double.IsNaN(Me.Span.Item2.Value) Then
+                    Me.SpanAtFactory = True
                 End If
             End If
         End Sub
