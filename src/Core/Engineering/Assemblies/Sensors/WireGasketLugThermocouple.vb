@@ -462,6 +462,14 @@ Namespace Core.Engineering.Assemblies.Sensors
         Public Overrides ReadOnly Property ObjectGraph(ByVal keyPrefix As String) As JObject
             Get
                 Dim jObj As JObject = MyBase.ObjectGraph(keyPrefix)
+                jObj(keyPrefix & "Style") = Style.ToString
+                jObj(keyPrefix & "ThermocoupleType") = ThermocoupleType.ToString
+                jObj(keyPrefix & "GasketMaterialType") = GasketMaterialType.ToString
+                If BoltDiameterCatalogOption IsNot Nothing Then jObj(keyPrefix & "BoltDiameterCatalogOption") = BoltDiameterCatalogOption.ObjectGraph
+                If Not String.IsNullOrEmpty(OtherBoltDiameterCatalogOption) Then jObj(keyPrefix & "OtherBoltDiameterCatalogOption") = OtherBoltDiameterCatalogOption
+                jObj(keyPrefix & "WireInsulationType") = WireInsulationType.ToString
+                If Not String.IsNullOrEmpty(OtherWireInsulationType) Then jObj(keyPrefix & "OtherWireInsulationType") = OtherWireInsulationType
+                jObj(keyPrefix & "WireInsulationIsStranded") = _wireInsulationIsStranded
                 Return jObj
             End Get
         End Property
@@ -472,6 +480,18 @@ Namespace Core.Engineering.Assemblies.Sensors
 
         Public Overrides Sub FillFromObjectGraph(ByVal jObj As JObject, ByVal keyPrefix As String)
             MyBase.FillFromObjectGraph(jObj, keyPrefix)
+            _style = Helper.ParseEnum(GetType(Styles), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Style"), Styles.Unknown)
+            _thermocoupleType = Helper.ParseEnum(GetType(ProbeTypes.TCType.Types), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "ThermocoupleType"), ProbeTypes.TCType.Types.Unknown)
+            _gasketMaterialType = Helper.ParseEnum(GetType(GasketMaterialTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "GasketMaterialType"), GasketMaterialTypes.None)
+            Dim boltDiameter As String = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "BoltDiameterCatalogOption", String.Empty)
+            If Not String.IsNullOrEmpty(boltDiameter) Then
+                _boltDiameterCatalogOption = New CatalogOptionItem
+                _boltDiameterCatalogOption.FillFromObjectGraph(JObject.Parse(boltDiameter))
+            End If
+            _otherBoltDiameter = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "OtherBoltDiameterCatalogOption", String.Empty)
+            _wireInsulationType = Helper.ParseEnum(GetType(WireInsulationTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "WireInsulationType"), WireInsulationTypes.Unknown)
+            _otherWireInsulationType = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "OtherWireInsulationType", String.Empty)
+            _wireInsulationIsStranded = TextUtil.ParseBool(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "WireInsulationIsStranded", False))
         End Sub
 
 #End Region ''JSON Conversion
