@@ -151,7 +151,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
         Public Shared Function GetFacingString(facing As FlangeFacing, shortForm As Boolean) As String
             Dim str As String
             If shortForm Then
-                str = TextUtil.SeparateOnTitleCase(facing.ToString.Replace("Type", "").Replace("_ ", "-"))
+                str = TextUtil.SeparateOnTitleCase(facing.ToString.Replace("Type", "")).Replace("_ ", "-")
             Else
                 str = TextUtil.SeparateOnTitleCase(facing.ToString)
                 str = TextUtil.Replace(str, "_ ", "-")
