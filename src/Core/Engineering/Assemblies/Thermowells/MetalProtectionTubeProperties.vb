@@ -1151,7 +1151,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 
 				catOptions.Add(
 				  "Pipe[" & Utilities.EngineeringUtil.GetDimensionString_Precise(
-					displaySettings.DimensionUnits, _processConnectionSize) & " " & _pipe.ScheduleNameShort & ",  " & _pipe.Material.Name &
+					displaySettings.DimensionUnits, _pipe.Size) & " " & _pipe.ScheduleNameShort & ",  " & _pipe.Material.Name &
 						   If(_tipStyle = TipStyles.FastResponse, " (Fast Response tip)", String.Empty) & "]")
 
 				catOptions.Add(
