@@ -211,6 +211,14 @@ Public Class AssemblyTests
         Assert.Equal({"Thermowell", "StandardSensor"}, copy.Items.Select(Function(i) i.GetType().Name))
         Assert.Equal(partNumber, copy.Items(1).LANDAVELPartNumber)
         Assert.Equal("52TT2NCZX; X: Mat.=316 SS", copy.Items(0).LANDAVELPartNumber)
+
+        ' A SwiftWell's standard tip follows its flange, which comes back with the SwiftWell part.
+        Dim sw As New Thermowell With {.ThermowellType = Thermowell.ThermowellTypes.SwiftWell, .ShankStyle = Thermowell.ShankStyles.Tapered,
+            .Flange = New Assemblies.Thermowells.FlangeProperties With {.Size = 2}}
+        sw.SwiftWell.ConnectionRating = SwiftWellProperties.ConnectionRatings._3000
+        Dim swCopy As New Thermowell
+        swCopy.FillFromObjectGraph(JObject.Parse(sw.ObjectGraph.ToString()))
+        Assert.Equal(0.875, swCopy.StandardTipDiameter)
     End Sub
 
     <Fact>

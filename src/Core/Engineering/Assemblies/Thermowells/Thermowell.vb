@@ -1527,7 +1527,7 @@ Namespace Core.Engineering.Assemblies.Thermowells
 
             For Each dSize As Double In oList
                 Dim sStd As String = If(dSize = 0.5, " (Std)", String.Empty)
-                oDict.Add(dSize, New Shenker.Library.GenericObject With {.Id = dSize, .Name = EngineeringUtil.GetDimensionString_Precise(unitStandard, dSize)})
+                oDict.Add(dSize, New Shenker.Library.GenericObject With {.Id = dSize, .Name = EngineeringUtil.GetDimensionString_Precise(unitStandard, dSize) & sStd})
             Next
 
             Return oDict
@@ -2014,7 +2014,10 @@ Namespace Core.Engineering.Assemblies.Thermowells
                 Case ThermowellTypes.Socket_Weld 'ok
                 Case ThermowellTypes.Sanitary_Capped : Me.Sanitary.FillFromObjectGraph(Newtonsoft.Json.JsonConvert.DeserializeObject(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & _sanitaryProperties.GetType.Name, Nothing)), keyPrefix)
                 Case ThermowellTypes.Sanitary_Weld_In : Me.Sanitary.FillFromObjectGraph(Newtonsoft.Json.JsonConvert.DeserializeObject(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & _sanitaryProperties.GetType.Name, Nothing)), keyPrefix)
-                Case ThermowellTypes.SwiftWell : Me.SwiftWell.FillFromObjectGraph(Newtonsoft.Json.JsonConvert.DeserializeObject(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & _swiftWellProperties.GetType.Name, Nothing)), keyPrefix)
+                Case ThermowellTypes.SwiftWell
+                    Me.SwiftWell.FillFromObjectGraph(Newtonsoft.Json.JsonConvert.DeserializeObject(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & _swiftWellProperties.GetType.Name, Nothing)), keyPrefix)
+                    ' The well's flange follows the restored SwiftWell flange.
+                    If Me.SwiftWell.Flange IsNot Nothing Then Me.Flange = Me.SwiftWell.Flange
             End Select
         End Sub
 #End Region
