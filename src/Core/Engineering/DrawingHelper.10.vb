@@ -518,7 +518,7 @@ Partial Public NotInheritable Class DrawingHelper
                         processThreadAdapterElement = CreateImageElement("ProcessThreadAdapterElement", imgProcessThreadAdapter)
                         processThreadAdapterElement.Depth = fittingElement.Depth + 1
 
-                        canvasWidth -= nearestStandardProcessNPTSize_Pixels
+                        canvasWidth -= processNPTSize_Pixels
                         processThreadAdapterElement.X = fittingElement.X + fittingElement.Width - processNPTSize_Pixels
                         elements.Add(processThreadAdapterElement)
                     End If
@@ -536,10 +536,10 @@ Partial Public NotInheritable Class DrawingHelper
                         Dim baElement As DrawingImageElement = (elements.Single(Function(nie) (nie.Name = "BayonetAdapterElement")))
                         processThreadAdapterElement.X = baElement.X + baElement.Width - bayonetCapWidth_Pixels
                         ' Removing the fitting before the summing loop keeps its width out of
-                        ' canvasWidth. Adding nearestStandardProcessNPTSize_Pixels returns the
+                        ' canvasWidth. Adding processNPTSize_Pixels returns the
                         ' overlap subtracted when the process adapter was placed.
                         elements.RemoveAll(Function(nie) (nie.Name = "FittingElement"))
-                        canvasWidth += nearestStandardProcessNPTSize_Pixels
+                        canvasWidth += processNPTSize_Pixels
 
                     ElseIf s.AttachingDevice.ProcessNPTSize < 0.375 Then
                         ' Below 3/8 NPT the fitting image is dropped as well, and the bayonet cap
