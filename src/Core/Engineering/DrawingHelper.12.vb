@@ -143,8 +143,9 @@ Namespace Core.Engineering
                 elements.Add(headElement)
             End If
 
-            ' overallWidth starts negative by the head padding because the loop below adds every
-            ' full element width. The padded region is shared between the head and the next part.
+            ' overallWidth starts negative by the head padding because the loop below adds the
+            ' full width of every element not excluded from the overall width. The padded region
+            ' is shared between the head and the next part.
             overallWidth -= overallWidthOffset
             ' This is the x where the part after the cold end begins. Lead wire and fitting logic
             ' below may replace it.
@@ -320,10 +321,10 @@ Namespace Core.Engineering
 
             ' Add To Draw List
             For Each element In elements
-                maxHeight = If(element.Height > maxHeight, element.Height, maxHeight)
-                overallWidth += element.Width
+                If Not element.ExcludeFromOverallWidth Then overallWidth += element.Width
                 ' Elements whose center line is already at or below the common line are not moved.
                 element.Y += If(centerLineY > element.VerticalCenterLine, centerLineY - element.VerticalCenterLine, 0)
+                maxHeight = If(element.Y + element.Height > maxHeight, element.Y + element.Height, maxHeight)
                 d.Elements.Add(element)
             Next
 
