@@ -43,7 +43,7 @@ Partial Public NotInheritable Class DrawingHelper
             Dim imgDraw As ImageDraw = LANDAVEL.Apps.Common.Core.Engineering.DrawingHelper.GetImageDraw(If(imageFormat.Equals(ImageFormat.Png), Color.Transparent, Color.White))
             Dim element As DrawingImageElement = Nothing
             ' Matches the exact runtime type only. Any other type, including a subclass of these,
-            ' leaves element Nothing, so Nothing is returned with no entry added.
+            ' leaves element Nothing, so an error entry is added and Nothing is returned.
             Select Case assemblyItm.[GetType]
                 Case GetType(Thermowell)
                     element = LANDAVEL.Apps.Common.Core.Engineering.DrawingHelper.CreateImageElement(imgDraw, "Thermowell", LANDAVEL.Apps.Common.Core.Engineering.DrawingHelper.GetImage_Thermowell(scaleFactor, CType(assemblyItm, Thermowell), displaySettings, includeMarkup, New List(Of DrawingImageElement)))
@@ -57,7 +57,7 @@ Partial Public NotInheritable Class DrawingHelper
 
             ' If result is already not Success on entry, no image is produced and nothing further
             ' is recorded.
-            If result.Status = IActionResultItem.ActionStatus.Success And element IsNot Nothing Then
+            If result.Status = IActionResultItem.ActionStatus.Success Then
                 If element IsNot Nothing Then
                     '   drawing element is ok, so let's add it to our image draw! ;-)
                     element.X = padding.Left
