@@ -288,10 +288,10 @@ Namespace Core.Engineering.Materials
         ''' <remarks></remarks>
         Public Shared Function GetThermodynamicRegion(tempK As Double, ByVal absolutePressureMPa As Double) As ThermodynamicRegions
 
-            ' And evaluates every operand, so both boundary functions run for any input even when
-            ' the temperature test already fails, and an exception from them ends the whole
-            ' classification. The tests run in order and the first match wins.
-            If absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK) And tempK < 623.15 Then Return ThermodynamicRegions.Region1
+            ' The Region1 test checks the temperature before its boundary function runs, while And
+            ' in the Region3 test evaluates every operand. The tests run in order and the first
+            ' match wins.
+            If tempK < 623.15 AndAlso absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK) Then Return ThermodynamicRegions.Region1
             If tempK <= GetSaturationTempR2_R3Boundary(tempK) And tempK >= 623.15 And absolutePressureMPa > GetSaturationPressureAlongR2_R3Boundary(tempK) Then Return ThermodynamicRegions.Region3
             If absolutePressureMPa < 10 And tempK > 1073.15 And tempK <= 2273.15 Then Return ThermodynamicRegions.Region5
             ' Anything at or below 1073.15 K that was not matched above becomes Region2. Above
@@ -487,8 +487,8 @@ Namespace Core.Engineering.Materials
 
 
         ''' <summary>
-        ''' These lists are filled only by InitializeTransportCoefficients, so Mu_0, Mu_1 and
-        ''' GetViscocity need at least one instance constructed first. Each construction rebuilds
+        ''' These lists are filled only by InitializeTransportCoefficients, which Mu_0 and Mu_1
+        ''' call when the lists are still Nothing. Each construction rebuilds
         ''' them with the same values.
         ''' </summary>
         Private Shared H_i As List(Of Double) = Nothing
@@ -496,7 +496,7 @@ Namespace Core.Engineering.Materials
         Private Shared i_i As List(Of Integer) = Nothing
         Private Shared j_i As List(Of Integer) = Nothing
 
-        Private Sub InitializeTransportCoefficients()
+        Private Shared Sub InitializeTransportCoefficients()
 
             'initialize values
             H_i = New List(Of Double)
@@ -566,6 +566,7 @@ Namespace Core.Engineering.Materials
                 Dim Theta As Decimal = tempK / 647.226#
 
                 Dim Term1 As Double = 0
+                If H_i Is Nothing Then InitializeTransportCoefficients()
                 For k As Integer = 0 To H_i.Count - 1
                     Term1 = Term1 + (H_i(k) / (Theta ^ k))
                 Next
@@ -579,6 +580,7 @@ Namespace Core.Engineering.Materials
                 Dim Theta As Decimal = tempK / 647.226#
                 Dim Density As Decimal = densityMetric / 317.763
                 Dim Term1 As Double = 0
+                If H_ij Is Nothing Then InitializeTransportCoefficients()
                 For k As Integer = 0 To H_ij.Count - 1
                     ' Density here is density/317.763. With Theta = 1 and reduced density 1, every
                     ' power base is zero and 0^0 is 1, so only the first entry survives: Mu_1 =
