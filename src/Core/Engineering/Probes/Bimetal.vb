@@ -669,7 +669,7 @@ Public Class Bimetal
                 list.Add(New GenericObject With {.Id = "100/500", .Name = "100/500" & TextUtil.SYMBOL_DEGREES & "C"})
 
             Case MeasurementUnitTypes.Single_F
-                list.Add(New GenericObject With {.Id = "-100/100 ", .Name = "-100/100" & TextUtil.SYMBOL_DEGREES & "F"})
+                list.Add(New GenericObject With {.Id = "-100/100", .Name = "-100/100" & TextUtil.SYMBOL_DEGREES & "F"})
                 list.Add(New GenericObject With {.Id = "-80/120", .Name = "-80/120" & TextUtil.SYMBOL_DEGREES & "F"})
                 list.Add(New GenericObject With {.Id = "-50/200", .Name = "-50/200" & TextUtil.SYMBOL_DEGREES & "F"})
                 list.Add(New GenericObject With {.Id = "-50/250", .Name = "-50/250" & TextUtil.SYMBOL_DEGREES & "F"})
@@ -715,7 +715,7 @@ Public Class Bimetal
                 list.Add(New GenericObject With {.Id = "0/300|30/570", .Name = "0/300" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(30/570" & TextUtil.SYMBOL_DEGREES & "F)"})
                 list.Add(New GenericObject With {.Id = "10/150|50/300", .Name = "10/150" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(50/300" & TextUtil.SYMBOL_DEGREES & "F)"})
                 list.Add(New GenericObject With {.Id = "0/400|30/750", .Name = "0/400" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(30/750" & TextUtil.SYMBOL_DEGREES & "F)"})
-                list.Add(New GenericObject With {.Id = "0/500|30/390", .Name = "0/500" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(30/390" & TextUtil.SYMBOL_DEGREES & "F)"})
+                list.Add(New GenericObject With {.Id = "0/500|30/930", .Name = "0/500" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(30/930" & TextUtil.SYMBOL_DEGREES & "F)"})
                 list.Add(New GenericObject With {.Id = "50/450|120/840", .Name = "50/450" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(120/840" & TextUtil.SYMBOL_DEGREES & "F)"})
                 list.Add(New GenericObject With {.Id = "100/500|220/930", .Name = "100/500" & TextUtil.SYMBOL_DEGREES & "C" & " " & "(220/930" & TextUtil.SYMBOL_DEGREES & "F)"})
 
@@ -798,7 +798,7 @@ Public Class Bimetal
                         Else
                         End If
                     Case MeasurementUnitTypes.Single_F, MeasurementUnitTypes.Dual_F_Inner
-                        If ts = "-20/120F" OrElse ts = "20/120F" OrElse ts = "30/120F" Then
+                        If ts = "-20/120F" OrElse ts = "20/120F" OrElse ts = "30/130F" Then
                             bDialSize5 = True
                         Else
                         End If
