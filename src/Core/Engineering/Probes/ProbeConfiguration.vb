@@ -469,12 +469,12 @@ Namespace Core.Engineering.Probes
             End Set
         End Property
         ''' <summary>
-        ''' Treats _diameter as inches here: 0.25 gives "6.35mm" in Metric.
+        ''' Treats _diameter as millimetres in Metric and inches otherwise: 6 gives "6mm" in Metric.
         ''' </summary>
         Public ReadOnly Property DiameterString As String
             Get
                 If DisplayUnitStandard = UnitStandards.Metric Then
-                    Return Math.Round(ConvertLength(_diameter / 12, LengthUnits.Foot, LengthUnits.Meter) * 1000, 2) & "mm"
+                    Return Math.Round(_diameter, 2) & "mm"
                 Else
                     Return FormatAsFraction(_diameter) & """"
                 End If
@@ -791,7 +791,7 @@ Namespace Core.Engineering.Probes
 
         Public Shared Function GetLeadWireArmorTransitionTypeShortString(ByVal type As LeadWireArmorTransitionTypes) As String
             Select Case type
-                Case LeadWireArmorTransitionTypes.PVC36_TeflonFlex_T375
+                Case LeadWireArmorTransitionTypes.PVC36_TeflonFlex_T375 : Return GetLeadWireArmorTransitionTypeString(type)
             End Select
             Return "None"
         End Function
@@ -1185,7 +1185,7 @@ Namespace Core.Engineering.Probes
             For Each diameterInches In diameters
                 Dim tag = If(diameterInches = IIf(inUnitStandard = UnitStandards.Metric, 6, 0.25), " (Std)", String.Empty)
                 If inUnitStandard = UnitStandards.Metric Then
-                    result.Add(diameterInches, Math.Round(1000 * ConvertLength(diameterInches / 12, LengthUnits.Foot, LengthUnits.Meter), 2) & "mm" & tag)
+                    result.Add(diameterInches, Math.Round(diameterInches, 2) & "mm" & tag)
                 Else
                     result.Add(diameterInches, FormatAsFraction(diameterInches) & """" & tag)
                 End If
@@ -1767,7 +1767,7 @@ Namespace Core.Engineering.Probes
                 If _sheathMaterial.LANDAVELCatalogSymbol = "X" Or String.IsNullOrEmpty(_sheathMaterial.LANDAVELCatalogSymbol) Then
                     ' An empty catalog symbol is treated like X, so a sheath material without a
                     ' symbol always becomes a special-order entry.
-                    result.Add("5", "X::" & _sheathMaterial.Name)
+                    result.Add("5", "X::" & If(String.IsNullOrEmpty(_sheathMaterial.Name), _sheathMaterialOther.Name, _sheathMaterial.Name))
                 Else
                     result.Add("5", _sheathMaterial.LANDAVELCatalogSymbol)
                 End If
@@ -1900,7 +1900,7 @@ Namespace Core.Engineering.Probes
 
                 '5
                 If _sheathMaterial.LANDAVELCatalogSymbol = "X" Or String.IsNullOrEmpty(_sheathMaterial.LANDAVELCatalogSymbol) Then
-                    result.Add("5", "X::" & _sheathMaterial.Name)
+                    result.Add("5", "X::" & If(String.IsNullOrEmpty(_sheathMaterial.Name), _sheathMaterialOther.Name, _sheathMaterial.Name))
                 Else
                     result.Add("5", _sheathMaterial.LANDAVELCatalogSymbol)
                 End If
