@@ -13,6 +13,7 @@ Public Class ProbeTypeTests
         Dim rtd = RTDType.GetTypeObject(RTDType.Types.RTD385)
         Assert.Equal(138.5055, rtd.Convert_CtoOhms(100), 4)
         Assert.Equal(100, rtd.Convert_OhmstoC(138.5055), 2)
+        Assert.Equal(rtd.HighLimitDegC, rtd.Convert_OhmstoC(rtd.Convert_CtoOhms(rtd.HighLimitDegC)), 2)
     End Sub
 
     <Fact>

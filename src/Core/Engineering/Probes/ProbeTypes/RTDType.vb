@@ -283,7 +283,7 @@ Namespace Core.Engineering.Probes.ProbeTypes
             ' 100.5. The cost grows with the width of the limits. If no step matches, as with NaN,
             ' the result stays 0.
             For tempval = Me.LowLimitDegC To Me.HighLimitDegC
-                If ohms > Me.Convert_CtoOhms(tempval) And ohms < Me.Convert_CtoOhms(tempval + 1) Then
+                If ohms > Me.Convert_CtoOhms(tempval) AndAlso ohms < Me.Convert_CtoOhms(tempval + 1) Then
                     ohmslim1 = Me.Convert_CtoOhms(tempval)
                     ohmslim2 = Me.Convert_CtoOhms(tempval + 1)
                     result = ((ohms - ohmslim1) / (ohmslim2 - ohmslim1)) + tempval
