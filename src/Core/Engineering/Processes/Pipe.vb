@@ -247,13 +247,12 @@ Namespace Core.Engineering.Processes
         End Operator
 
         ''' <summary>
-        ''' The clone shares the schedule table and the Material instance with the original, so
-        ''' setting the name below writes to that same object.
+        ''' The clone gets its own schedule table and its own copy of the Material.
         ''' </summary>
         Public Function DeepCopy() As Pipe
             Dim cpy As Pipe = CType(Me.MemberwiseClone(), Pipe)
-            cpy.InnerDiameterSchedules = Me.InnerDiameterSchedules
-            cpy.Material.Name = Me.Material.Name
+            If Me.InnerDiameterSchedules IsNot Nothing Then cpy.InnerDiameterSchedules = New Dictionary(Of Schedules, Double)(Me.InnerDiameterSchedules)
+            cpy.Material = CType(Me.Material.DeepCopy(), Material)
             Return cpy
         End Function
 
