@@ -351,6 +351,10 @@ Namespace Core.Engineering.Processes
             Me.FluidType = Helper.ParseEnum(GetType(Process.FluidTypes), AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "FluidType"), Process.FluidTypes.Other)
             Me.Fluid.FillFromObjectGraph(Newtonsoft.Json.JsonConvert.DeserializeObject(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Fluid", Nothing)), keyPrefix)
 
+            Dim fvk As String = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "FluidVelocityKnown", String.Empty)
+            Dim velocityKnown As Boolean
+            If Boolean.TryParse(fvk, velocityKnown) Then Me.FluidVelocityKnown = velocityKnown
+
             ' A missing or non-numeric value leaves the current velocity or flow rate untouched
             ' rather than clearing it.
             Dim flv As String = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "FluidVelocity", String.Empty)
