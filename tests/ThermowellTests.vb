@@ -254,6 +254,8 @@ Public Class ThermowellTests
         Near(477.594, CDbl(s.AbsoluteTemperature_Kelvin), 0.0001)
         Near(0.790800, CDbl(s.AbsolutePressure_MPa), 0.0001)
         Near(0.23377, CDbl(s.Density), 0.0005)
+        ' 900 °F, 100 psig (755.37 K, 0.7908 MPa abs), region 2: ρ = 2.283 kg/m³ = 0.14253 lb/ft³.
+        Near(0.14253, CDbl(Substances.Fluids.Steam.GetSteam(900, 100, UnitStandards.English).Density), 0.0005)
 
         Assert.Equal(100, ConvertTemp(212, TemperatureUnits.DegF, TemperatureUnits.DegC), 9)
         Assert.Equal(6.89475, ConvertPressure(1000, PressureUnits.Psi, PressureUnits.MPa), 9)

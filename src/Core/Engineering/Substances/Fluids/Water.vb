@@ -181,12 +181,13 @@ Namespace Core.Engineering.Substances.Fluids
         End Function
 
         ''' <summary>
-        ''' Checks run in order and the first match wins. Because And (not AndAlso) evaluates every
-        ''' operand, the boundary functions run for every temperature.
+        ''' Checks run in order and the first match wins. The Region 1 check uses AndAlso, so the
+        ''' R1/R2 saturation pressure is only computed below 623.15 K; the other boundary
+        ''' functions run for every temperature.
         ''' </summary>
         Private Shared Function GetThermodynamicRegion(tempK As Decimal, absolutePressureMPa As Decimal) As ThermodynamicRegions
-            If (absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK)) And
-               (tempK < 273.15 + 350.0) Then
+            If (tempK < 273.15 + 350.0) AndAlso
+               (absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK)) Then
                 Return ThermodynamicRegions.Region1
             ElseIf (tempK <= GetSaturationTempR2_R3Boundary(tempK)) And
                (tempK >= 273.15 + 350.0) And
