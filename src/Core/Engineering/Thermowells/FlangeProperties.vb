@@ -203,7 +203,7 @@ Public Class FlangeProperties
     End Function
     Public Shared Function GetFacingStringShort(ByVal facing As FlangeFacing) As String
         ' "Type" is dropped, so RingJointType shows as "Ring Joint".
-        Return TextUtil.SeparateOnTitleCase(facing.ToString.Replace("Type", "").Replace("_ ", "-"))
+        Return TextUtil.SeparateOnTitleCase(facing.ToString.Replace("Type", "")).Replace("_ ", "-")
     End Function
     Public Shared Function GetFacingAbbreviation(ByVal facing As FlangeFacing) As String
         Select Case facing
@@ -303,7 +303,7 @@ Public Class FlangeProperties
     Public Overloads Shared Function GetSizeFromValue(ByVal unitStandard As EngineeringUtil.UnitStandards, ByVal size As Double) As FlangeSize
         Dim fs As Double = size
         If unitStandard = EngineeringUtil.UnitStandards.Metric Then
-            fs = Math.Round(EngineeringUtil.ConvertLength(fs / 1000, EngineeringUtil.LengthUnits.Meter, EngineeringUtil.LengthUnits.Foot) / 12, 2)
+            fs = Math.Round(EngineeringUtil.ConvertLength(fs / 1000, EngineeringUtil.LengthUnits.Meter, EngineeringUtil.LengthUnits.Foot) * 12, 2)
         End If
 
         ' Matching is exact equality on the Double, so values between listed sizes, e.g. 1.25,
