@@ -289,7 +289,7 @@ Namespace Core.Engineering.Thermowells
             Dim returnFile As New Common.IO.LANDAVELFile
             ' Encoding.UTF8.GetBytes writes no byte-order mark, so the file starts directly with
             ' the header text.
-            returnFile.BinaryContent = Text.Encoding.UTF8.GetBytes(Me.CreateCSVFileContent_InTools(result))
+            returnFile.BinaryContent = Text.Encoding.UTF8.GetBytes(If(content, Me.CreateCSVFileContent_InTools(result)))
             Return returnFile
         End Function
         ''' <summary>
