@@ -51,7 +51,7 @@ Partial Public Class ThermowellDesignReport
                     Select Case OutputUnits
                         Case EngineeringUtil.UnitStandards.Metric
                             If VonMisesCriteriaStressAtRoot_SteadyState.Second >= psi.Second Then
-                                result.Add("Von Mises Criteria Stress (Steady State) at Root (" & Math.Round(VonMisesCriteriaStressAtRoot_SteadyState.Second, 6) & " MPa) is greater than allowable stress (" & Math.Round(psi.Second, 3) & " MPa).")
+                                result.Add("Von Mises Criteria Stress (Steady State) at Root (" & Math.Round(VonMisesCriteriaStressAtRoot_SteadyState.Second, 3) & " MPa) is greater than allowable stress (" & Math.Round(psi.Second, 3) & " MPa).")
                             End If
                         Case Else
                             If VonMisesCriteriaStressAtRoot_SteadyState.First >= psi.First Then
