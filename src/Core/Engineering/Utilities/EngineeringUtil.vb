@@ -502,7 +502,7 @@ Namespace Core.Engineering.Utilities
                             ' Kelvin goes to Celsius, then Celsius goes to Fahrenheit, so 373.15 K
                             ' gives 212°F.
                             Case TemperatureUnits.Kelvin : Return ConvertTemp(ConvertTemp(tempValue, TemperatureUnits.Kelvin, TemperatureUnits.DegC), TemperatureUnits.DegC, TemperatureUnits.DegF)
-                            Case TemperatureUnits.Rankin : Return (tempValue - 459.69)
+                            Case TemperatureUnits.Rankin : Return (tempValue - 459.67)
                         End Select
 
                     Case TemperatureUnits.Kelvin
@@ -512,7 +512,7 @@ Namespace Core.Engineering.Utilities
                         Return ConvertTemp(tempValue, fromUnit, TemperatureUnits.DegC) + 273.15
 
                     Case TemperatureUnits.Rankin
-                        Return ConvertTemp(tempValue, fromUnit, TemperatureUnits.DegF) + 459.69
+                        Return ConvertTemp(tempValue, fromUnit, TemperatureUnits.DegF) + 459.67
                 End Select
             End If
 
