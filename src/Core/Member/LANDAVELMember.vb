@@ -113,9 +113,9 @@ Namespace Core.Member
                 If TypeOf _profile.CompanyAddress Is USAddress Then
                     Dim addr As USAddress = DirectCast(_profile.CompanyAddress, USAddress)
                     _items.Add(String.Concat(addr.City.Name, ", ", addr.State.Abbreviation, " ", addr.ZipCode.Zip))
-                Else
-                    ' Expects CompanyAddress to be set, because there is no Nothing check here as
-                    ' there is in ShortContactBlock.
+                ElseIf _profile.CompanyAddress IsNot Nothing Then
+                    ' The address lines are left out when there is no company address, as in
+                    ' ShortContactBlock.
                     Dim addr As Address = DirectCast(_profile.CompanyAddress, Address)
                     _items.Add(String.Concat(addr.City.Name, " ", addr.PostalCode))
                     _items.Add(addr.Country.Name)
@@ -153,7 +153,7 @@ Namespace Core.Member
                     _items.Add(String.Concat("Ph: ", Me.Info.Phone))
                 End If
 
-                Return TextUtil.JoinFromListOfString(_items, TextUtil.RenderNewLine())
+                Return TextUtil.JoinFromListOfString(_items, TextUtil.RenderNewLine(renderAs))
             End Get
         End Property
 
