@@ -272,7 +272,9 @@ Public NotInheritable Class ImageHelper
 	''' <param name="inputStream">A System.IO.Stream of the image</param>
 	''' <returns>A System.Web.UI.Pair of the width and height of the given image</returns>
 	Public Shared Function GetImageSizeFromStream(ByVal inputStream As System.IO.Stream) As System.Web.UI.Pair
-		Return GetImageSize(GetImageFromStream(inputStream))
+		Using img As System.Drawing.Image = GetImageFromStream(inputStream)
+			Return GetImageSize(img)
+		End Using
 	End Function
 
 	''' <summary>
@@ -365,6 +367,7 @@ Public NotInheritable Class ImageHelper
 						' Without KeepAspectRatio the requested sizes are used as given.
 						' Bitmap rejects a zero or negative size, and that exception lands in
 						' the Catch below.
+						imgNew.Dispose()
 						imgNew = New System.Drawing.Bitmap(lNewWidth, lNewHeight, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 						graphic = System.Drawing.Graphics.FromImage(imgNew)
 
@@ -409,7 +412,7 @@ Public NotInheritable Class ImageHelper
 					memStream.Close()
 				End Try
 				' The caller owns the returned image.
-				Return CType(imgNew.Clone, System.Drawing.Image)
+				Return imgNew
 			Else
 				Return imgOriginal
 			End If
