@@ -41,12 +41,13 @@ Namespace Messaging
       End Try
 
       Try
-        Dim smtp As New SmtpClient(host)
-        smtp.EnableSsl = True
-        ' The port comes from the smtpPort app setting, with 25 passed as the fallback. SSL is
-        ' enabled whatever port is used.
-        smtp.Port = TextUtil.ParseInt(ConfigurationManager.AppSettings("smtpPort"), 25)
-        smtp.Send(msg)
+        Using smtp As New SmtpClient(host)
+          smtp.EnableSsl = True
+          ' The port comes from the smtpPort app setting, with 25 passed as the fallback. SSL is
+          ' enabled whatever port is used.
+          smtp.Port = TextUtil.ParseInt(ConfigurationManager.AppSettings("smtpPort"), 25)
+          smtp.Send(msg)
+        End Using
         result.Entries.Add(New ActionResultItem(IActionResultItem.ActionStatus.Complete))
       Catch ex As Exception
 
