@@ -47,9 +47,9 @@ Namespace Resources
         dtEnd = Now
 
       Catch ex As Exception
-        ' Failures are logged and swallowed, so Build returns an empty DataSet rather than
-        ' throwing.
+        ' Failures are logged and rethrown, so an empty DataSet is never returned and cached.
         CommonDB.LogError(_userId, "www.sample-co.example", "Website", "GetGRMSData_Customers", String.Empty, ex.Message, ex.StackTrace, String.Empty)
+        Throw
       Finally
 
       End Try
