@@ -1,4 +1,4 @@
-' Stand-in for Shenker.Library (the in-house framework, also referenced as Zenrono.Library): base objects.
+' Stand-in for Shenker.Library (the in-house framework, also known as Zenrono.Library): base objects.
 Namespace Shenker.Library
 
     Public Interface IIdentifiable
