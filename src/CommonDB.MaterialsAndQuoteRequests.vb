@@ -369,28 +369,28 @@ Partial Public Class CommonDB
             If matId > 0 And matId = materialId Then
                 For Each dc As DataColumn In dr.Table.Columns
                     If dc.ColumnName.StartsWith("Modulus_") Then
-                        Dim time As Double = Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, dc.ColumnName, 0)
+                        Dim modulus As Double = Shenker.Library.Utilities.DBUtil.CheckFieldForNull(dr, dc.ColumnName, 0)
                         ' Only positive cells are kept, so a null or zero cell leaves no entry for
                         ' that column.
-                        If time > 0 Then
+                        If modulus > 0 Then
                             ' The suffix after the last underscore becomes the key, e.g.
-                            ' "Modulus_70" gives 70 and "Modulus_M3" gives -3; month-marked
+                            ' "Modulus_70" gives 70 and "Modulus_M3" gives -3; minus-marked
                             ' columns get negative keys, so they sort before every plain key.
-                            Dim timeStr As String = Shenker.Library.Utilities.TextUtil.RightFromLast(dc.ColumnName, "_")
-                            Dim isMonth As Boolean = False
-                            If timeStr.IndexOf("M") >= 0 Then
-                                timeStr = Shenker.Library.Utilities.TextUtil.RightFrom(timeStr, "M")
-                                isMonth = True
+                            Dim tempStr As String = Shenker.Library.Utilities.TextUtil.RightFromLast(dc.ColumnName, "_")
+                            Dim isMinus As Boolean = False
+                            If tempStr.IndexOf("M") >= 0 Then
+                                tempStr = Shenker.Library.Utilities.TextUtil.RightFrom(tempStr, "M")
+                                isMinus = True
                             End If
-                            ' A suffix that is not numeric after removing the month marker is
+                            ' A suffix that is not numeric after removing the minus marker is
                             ' skipped, not raised.
-                            If IsNumeric(timeStr) Then
-                                Dim timeVal As Double = timeStr
-                                If isMonth Then timeVal = -timeVal
+                            If IsNumeric(tempStr) Then
+                                Dim tempF As Double = tempStr
+                                If isMinus Then tempF = -tempF
                                 ' When two columns produce the same key, the first column in table
                                 ' order wins.
-                                If dc.ColumnName.StartsWith("Modulus_") And Not toReturn.ContainsKey(timeVal) Then
-                                    toReturn.Add(timeVal, time)
+                                If dc.ColumnName.StartsWith("Modulus_") And Not toReturn.ContainsKey(tempF) Then
+                                    toReturn.Add(tempF, modulus)
                                 End If
                             End If
                         End If
@@ -414,17 +414,17 @@ Partial Public Class CommonDB
                         If maws > 0 Then
                             ' Same key rule as the elastic moduli: "Maws_M6" gives -6, "Maws_400"
                             ' gives 400, and non-positive cells are skipped.
-                            Dim temp As String = Shenker.Library.Utilities.TextUtil.RightFromLast(dc.ColumnName, "_")
-                            Dim isMonth As Boolean = False
-                            If temp.IndexOf("M") >= 0 Then
-                                temp = Shenker.Library.Utilities.TextUtil.RightFrom(temp, "M")
-                                isMonth = True
+                            Dim tempStr As String = Shenker.Library.Utilities.TextUtil.RightFromLast(dc.ColumnName, "_")
+                            Dim isMinus As Boolean = False
+                            If tempStr.IndexOf("M") >= 0 Then
+                                tempStr = Shenker.Library.Utilities.TextUtil.RightFrom(tempStr, "M")
+                                isMinus = True
                             End If
-                            If IsNumeric(temp) Then
-                                Dim timeVal As Double = temp
-                                If isMonth Then timeVal = -timeVal
-                                If dc.ColumnName.StartsWith("Maws_") And Not toReturn.ContainsKey(timeVal) Then
-                                    toReturn.Add(timeVal, maws)
+                            If IsNumeric(tempStr) Then
+                                Dim tempF As Double = tempStr
+                                If isMinus Then tempF = -tempF
+                                If dc.ColumnName.StartsWith("Maws_") And Not toReturn.ContainsKey(tempF) Then
+                                    toReturn.Add(tempF, maws)
                                 End If
                             End If
                         End If
