@@ -820,8 +820,8 @@ Public NotInheritable Class AppHelper
 		Dim unit As Integer = 30 * ratio
 		' Width is 30 * ratio per digit. Example: Id 12345 at ratio 1 gives 150. Without an
 		' Id, 5 units are reserved for "None".
-		Dim xWidth As Integer = If(landavelDwg.Id > 0, landavelDwg.Id.ToString().Length * unit, 5 * unit)
-		Dim dwgNumberBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "DrawingNumberBox", strokeColor, borderThickness, "Dwg #:", fontName, labelFontSize, ContentAlignment.TopLeft, revNumberBox.Height, xWidth, (revNumberBox.X - (xWidth - borderThickness)), revNumberBox.Y)
+		Dim dwgNumberBoxWidth As Integer = If(landavelDwg.Id > 0, landavelDwg.Id.ToString().Length * unit, 5 * unit)
+		Dim dwgNumberBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "DrawingNumberBox", strokeColor, borderThickness, "Dwg #:", fontName, labelFontSize, ContentAlignment.TopLeft, revNumberBox.Height, dwgNumberBoxWidth, (revNumberBox.X - (dwgNumberBoxWidth - borderThickness)), revNumberBox.Y)
 		dwgNumberBox.TextPadding.Top = 2 * strokePadding
 		dwgNumberBox.TextPadding.Left = 2 * strokePadding
 		Dim dwgNumber As String = If(landavelDwg.Id > 0, landavelDwg.Id, "None")
@@ -976,9 +976,9 @@ Public NotInheritable Class AppHelper
 		boxHeight = boxHeight + (bottomSectionBox.Height - borderThickness)
 
 		'contact card
-		Dim constdWidth As Integer = imageCard.Width + (2 * borderThickness)
+		Dim contactCardBoxWidth As Integer = imageCard.Width + (2 * borderThickness)
 		' The card box is pinned to the right end of the bottom section.
-		Dim contactCardBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "ContactCardBox", strokeColor, borderThickness, String.Empty, String.Empty, 0.0F, ContentAlignment.TopLeft, bottomSectionHeight, constdWidth, bottomSectionBox.X + bottomSectionBox.Width - (imageCard.Width + (2 * borderThickness)), bottomSectionBox.Y)
+		Dim contactCardBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "ContactCardBox", strokeColor, borderThickness, String.Empty, String.Empty, 0.0F, ContentAlignment.TopLeft, bottomSectionHeight, contactCardBoxWidth, bottomSectionBox.X + bottomSectionBox.Width - (imageCard.Width + (2 * borderThickness)), bottomSectionBox.Y)
 		Dim contactCardImage As ImageElement = CreateImageElementFromFile(nidDrawing, "ContactCardImage", bigImageCard, contactCardBox.X + borderThickness, contactCardBox.Y + borderThickness)
 
 		'NTS 
@@ -999,7 +999,7 @@ Public NotInheritable Class AppHelper
 		Dim tolerancesImageObtained As ImageElement = CreateImageElementFromFile(nidDrawing, "TolearancesImage", bigImageTolerances, tolerancesBox.X + (2 * borderThickness), tolerancesBox.Y + borderThickness + (3 * textBoxPaddingY))
 
 		'audit
-		Dim auditInfoBoxWidth As Integer = boxWidth - (tolerancesBoxWidth + constdWidth) + (2 * borderThickness)
+		Dim auditInfoBoxWidth As Integer = boxWidth - (tolerancesBoxWidth + contactCardBoxWidth) + (2 * borderThickness)
 		' The audit box takes the width left over, plus 2 borders for the shared edges.
 		' Example: 1000 - (300 + 404) + 4 = 300. Its header starts just below mid-height of
 		' the bottom section.
@@ -1031,7 +1031,7 @@ Public NotInheritable Class AppHelper
 		Dim refBoxHeight As Double = Math.Round((bottomSectionBox.Height * 0.6875) - (0.8 * borderThickness))
 		' The height is 0.6875 of the bottom section, rounded. Example: 243 * 0.6875 - 1.6 =
 		' 165.46, which gives 165.
-		Dim refDataBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "ReferenceDataBox", strokeColor, borderThickness, "Reference Data:", fontName, fontSize, ContentAlignment.TopLeft, refBoxHeight, boxWidth - constdWidth + borderThickness, bottomSectionBox.X, bottomSectionBox.Y - (refBoxHeight - borderThickness))
+		Dim refDataBox As RectangleShapeElement = CreateBoxElement(nidDrawing, "ReferenceDataBox", strokeColor, borderThickness, "Reference Data:", fontName, fontSize, ContentAlignment.TopLeft, refBoxHeight, boxWidth - contactCardBoxWidth + borderThickness, bottomSectionBox.X, bottomSectionBox.Y - (refBoxHeight - borderThickness))
 
 		refDataBox.TextPadding.Top = (2 * textBoxPaddingY)
 		refDataBox.TextPadding.Left = (2 * textBoxPaddingY)
@@ -1190,12 +1190,12 @@ Public NotInheritable Class AppHelper
 		Dim valueBore As TextElement = CreateTextElement(nidDrawing, "BoreDiameter", twConfig.GetDimensionString(twConfig.BoreSize), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV4.X - twLabelLineV3.X, twLabelLineV3.X, labelBore.Y)
 
 		'row6
-		Dim labelLad As TextElement = CreateTextElement(nidDrawing, "LagExtensionLabel", "Lag Ext. (T)", fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV3.X - twLabelLineV.X, twLabelLineV.X, labelBore.Y + labelBore.Height - strokePadding)
-		labelLad.Font.Bold = True
-		Dim valueLag As TextElement = CreateTextElement(nidDrawing, "LagExtension", twConfig.GetDimensionString(twConfig.LagExtension, "None"), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV4.X - twLabelLineV3.X, twLabelLineV3.X, labelLad.Y)
+		Dim labelLag As TextElement = CreateTextElement(nidDrawing, "LagExtensionLabel", "Lag Ext. (T)", fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV3.X - twLabelLineV.X, twLabelLineV.X, labelBore.Y + labelBore.Height - strokePadding)
+		labelLag.Font.Bold = True
+		Dim valueLag As TextElement = CreateTextElement(nidDrawing, "LagExtension", twConfig.GetDimensionString(twConfig.LagExtension, "None"), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV4.X - twLabelLineV3.X, twLabelLineV3.X, labelLag.Y)
 
 		'row5
-		Dim labelTipThick As TextElement = CreateTextElement(nidDrawing, "TipThicknessLabel", "Tip Thickness (t)", fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV4.X - twLabelLineV.X, twLabelLineV.X, labelLad.Y + labelLad.Height - strokePadding)
+		Dim labelTipThick As TextElement = CreateTextElement(nidDrawing, "TipThicknessLabel", "Tip Thickness (t)", fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV4.X - twLabelLineV.X, twLabelLineV.X, labelLag.Y + labelLag.Height - strokePadding)
 		labelTipThick.Font.Bold = True
 		Dim valueTipThick As TextElement = CreateTextElement(nidDrawing, "TipThickness", twConfig.GetDimensionString(twConfig.TipThickness), fontName, caseLabelFontSize, ContentAlignment.MiddleCenter, rowHeight, twLabelLineV3.X - twLabelLineV4.X, twLabelLineV4.X, labelTipThick.Y)
 

@@ -28,16 +28,16 @@ Partial Public Class CommonDB
                     If withAssemblyItems Then
                         ' Assemblies and items exist only after the cart JSON has been parsed, so
                         ' this must follow HydrateQuoteRequestCart.
-                        For Each assebly As QuoteRequestCartAssembly In qrc.Assemblies
-                            Dim aiL As List(Of IAssemblyItem) = GetAssemblyItems(assebly.AssemblyId, ds)
-                            For Each cartItem As QuoteRequestCartItem In assebly.Items
+                        For Each cartAssembly As QuoteRequestCartAssembly In qrc.Assemblies
+                            Dim aiL As List(Of IAssemblyItem) = GetAssemblyItems(cartAssembly.AssemblyId, ds)
+                            For Each cartItem As QuoteRequestCartItem In cartAssembly.Items
                                 ' Items are matched by AssemblyItemId; an item with no match keeps
                                 ' no AssemblyItem and no settings.
                                 Dim assemblyItem As IAssemblyItem = aiL.FirstOrDefault(Function(x) x.Id = cartItem.AssemblyItemId)
                                 If Not assemblyItem Is Nothing Then
                                     cartItem.AssemblyItem = assemblyItem
                                     ' Each matched item receives its parent assembly's settings.
-                                    cartItem.AssemblySettings = assebly.AssemblySettings
+                                    cartItem.AssemblySettings = cartAssembly.AssemblySettings
                                 End If
                             Next
                         Next

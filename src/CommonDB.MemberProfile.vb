@@ -57,10 +57,10 @@ Partial Public Class CommonDB
         p.PreferredOutsideRepUser.Name = Trim(DBUtil.CheckFieldForNull(dr, "PreferredOutsideRepName", String.Empty))
 
         'hydrate inside sales reps
-        Dim s1 As String = Trim(DBUtil.CheckFieldForNull(dr, "InsideSalesRepNames", String.Empty))
+        Dim commaSeparatedNames As String = Trim(DBUtil.CheckFieldForNull(dr, "InsideSalesRepNames", String.Empty))
         ' Names arrive joined by comma-space and emails by pipe. Both are converted to pipe
         ' lists, so "Ann Lee, Bo Kim" becomes "Ann Lee|Bo Kim" and then two entries.
-        Dim insideSalesRepNames As String = TextUtil.Replace(s1, ", ", "|")
+        Dim insideSalesRepNames As String = TextUtil.Replace(commaSeparatedNames, ", ", "|")
 
         Dim insideSalesRepEmailsPipeDelim As String = Trim(DBUtil.CheckFieldForNull(dr, "InsideSalesRepEmails", String.Empty))
 

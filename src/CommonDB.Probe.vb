@@ -61,8 +61,8 @@ Partial Public Class CommonDB
 
                 ' Options are stored as one pipe-separated string. Tokens that do not parse to a
                 ' known option are skipped rather than failing the row.
-                Dim somOptions = TextUtil.SplitIntoListOfString(Trim(DBUtil.CheckFieldForNull(dr, "Bimetal_Options", String.Empty)), "|")
-                For Each s In somOptions
+                Dim bimetalOptions = TextUtil.SplitIntoListOfString(Trim(DBUtil.CheckFieldForNull(dr, "Bimetal_Options", String.Empty)), "|")
+                For Each s In bimetalOptions
                     Dim eo As Probes.Bimetal.Options = TextUtil.ParseEnum(GetType(Probes.Bimetal.Options), s, Probes.Bimetal.Options.Unknown)
                     If eo = Probes.Bimetal.Options.Unknown Then Continue For
 

@@ -521,16 +521,16 @@ Namespace Core.Sales
         ''' stops at 1 and the new item takes slot 1.
         ''' </summary>
         Public Sub UpdateItem(itm As QuoteRequestCartItem)
-            Dim blConatins As Boolean = False
+            Dim itemFound As Boolean = False
             Dim iIndex As Integer = 0
             For Each i As QuoteRequestCartItem In _items
                 If (i.AssemblyItemId = itm.AssemblyItemId) Then
-                    blConatins = True
+                    itemFound = True
                     Exit For
                 End If
                 iIndex = iIndex + 1
             Next
-            If blConatins Then
+            If itemFound Then
                 _items.RemoveAt(iIndex)
                 _items.Insert(iIndex, itm)
             Else
