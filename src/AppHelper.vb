@@ -850,7 +850,7 @@ Public NotInheritable Class AppHelper
 		Dim charWidth As Integer = 16 * ratio 'define width dependending of the zoom
 		Dim maxWidth As Integer = 400 * ratio
 		Dim minWidth As Integer = If(headerText.Length > 13, 325, 200) * ratio
-		Dim widthCalculated As Integer = Convert.ToInt32(charWidth * longestTagNumberLength)
+		Dim widthCalculated As Integer = charWidth * longestTagNumberLength
 		' With boxWidth 0, the width is the longest tag times charWidth, clamped to the min
 		' and max. Example: ratio 1, a 20-character tag and a short header give 320, inside
 		' 200 to 400. A non-zero boxWidth is used as the per-column width, and on return is

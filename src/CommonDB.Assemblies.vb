@@ -250,8 +250,7 @@ Partial Public Class CommonDB
         Try
             Dim db As Shenker.Library.Data.DataBase = GetDatabase(Databases.Assembly)
             If db IsNot Nothing Then
-                Dim ds As DataSet = db.ExecuteDataSet({"Assembly"}, "p_getAssemblyList", userId, searchFilter)
-                Return ds
+                Return db.ExecuteDataSet({"Assembly"}, "p_getAssemblyList", userId, searchFilter)
             End If
         Catch ex As Exception
             Throw New Exception("Database Error: " + ex.Message)
@@ -274,8 +273,7 @@ Partial Public Class CommonDB
                     tables(tables.Length - 1) = "AssemblyItem"
                 End If
                 ' The items flag is sent as 1 or 0.
-                Dim ds As DataSet = db.ExecuteDataSet(tables, "p_getAssembly", assemblyId, revision, If(withAssemblyItems, 1, 0))
-                Return ds
+                Return db.ExecuteDataSet(tables, "p_getAssembly", assemblyId, revision, If(withAssemblyItems, 1, 0))
             End If
         Catch ex As Exception
             Throw New Exception("Database Error: " + ex.Message)

@@ -375,7 +375,7 @@ Partial Public Class CommonDB
             If DBUtil.ErrorOccured(db.GetParameterValue(dbCommand, "@Error")) Then
                 ' The error code from the procedure is carried in the entry text as "ErrorCode="
                 ' followed by the value.
-                ar.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, CStr("ErrorCode=" & db.GetParameterValue(dbCommand, "@Error"))))
+                ar.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Error, "ErrorCode=" & db.GetParameterValue(dbCommand, "@Error")))
             Else
                 ar.Entries.Add(New ActionResultItem("TransactionResult", IActionResultItem.ActionStatus.Complete))
             End If

@@ -70,8 +70,7 @@ Partial Public Class CommonDB
 
     Public Function GetStateProvincesData() As DataSet
         Dim db As DataBase = GetCommonDatabase()
-        Dim ds As DataSet = db.ExecuteDataSet("p_getStateProvinceCodes", Nothing)
-        Return ds
+        Return db.ExecuteDataSet("p_getStateProvinceCodes", Nothing)
     End Function
 
     Public Function GetStateProvinces() As List(Of StateProvince)
@@ -126,8 +125,7 @@ Partial Public Class CommonDB
 
     Public Function GetCountriesData() As DataSet
         Dim db As DataBase = GetCommonDatabase()
-        Dim ds As DataSet = db.ExecuteDataSet("p_getCountryCodes", Nothing)
-        Return ds
+        Return db.ExecuteDataSet("p_getCountryCodes", Nothing)
     End Function
 
     Public Function GetCountries() As List(Of Country)

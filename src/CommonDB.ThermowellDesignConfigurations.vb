@@ -96,7 +96,7 @@ Partial Public Class CommonDB
                         ' Zero rows, or more than one distinct id, returns Nothing rather than
                         ' an empty configuration.
                         If data.Count = 1 Then
-                            Return CType(data(0), ThermowellDesignConfiguration)
+                            Return data(0)
                         End If
                     End If
                 End If

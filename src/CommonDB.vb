@@ -289,8 +289,7 @@ Partial Public Class CommonDB
       End If
     End If
 
-    Dim pair As New System.Web.UI.Pair(totalCount, displayCount)
-    Return pair
+    Return New System.Web.UI.Pair(totalCount, displayCount)
   End Function
 
 

@@ -348,7 +348,7 @@ Public NotInheritable Class ImageHelper
 							If newWidth > 0 Then
 								' In VB, "/" on two Integers yields a Double, so the ratio is
 								' not truncated before Math.Floor.
-								lNewHeight = CType(Math.Floor(CType(newWidth * (imgOriginal.Size.Height / imgOriginal.Size.Width), Double)), Integer)
+								lNewHeight = CType(Math.Floor(newWidth * (imgOriginal.Size.Height / imgOriginal.Size.Width)), Integer)
 								lNewWidth = newWidth
 								If newHeight < lNewHeight And newHeight > 0 Then
 									lNewWidth = CType(Math.Floor(CType(lNewWidth * newHeight, Double) / CType(lNewHeight, Double)), Integer)

@@ -86,7 +86,7 @@ Namespace Webservices
       Dim searchString = CStr(contextDictionary("SearchString"))
       Dim userId = CStr(contextDictionary("UserId"))
       Dim additionalParameters = CStr(contextDictionary("AdditionalParameters"))
-      Dim enableAllOption = CStr(TextUtil.ParseBool(CStr(contextDictionary("EnableAllOption")), False))
+      Dim enableAllOption = TextUtil.ParseBool(CStr(contextDictionary("EnableAllOption")), False)
       Dim allOptionText = CStr(contextDictionary("AllOptionText"))
       Dim dataValueField = CStr(contextDictionary("DataValueField"))
       Dim dataTextField = CStr(contextDictionary("DataTextField"))
@@ -139,7 +139,7 @@ Namespace Webservices
 
 #Region " Add All Option "
 
-        If (CBool(enableAllOption)) Then
+        If enableAllOption Then
           Dim allOption = New RadComboBoxItemData()
           allOption.Text = allOptionText
           allOption.Value = String.Empty
