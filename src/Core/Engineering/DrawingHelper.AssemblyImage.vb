@@ -335,7 +335,6 @@ Partial Public NotInheritable Class DrawingHelper
                                                         canvasRectangle As Rectangle,
                                                         ByRef columnWidth As Integer) As List(Of Image)
         Dim images As List(Of Image) = New List(Of Image)
-        '### MODIFIED to withstand IList from GetTagNumbers() (for badge numbers)
         Dim lTags As List(Of String) = a.TagNumbersList(True)
         If lTags.Count > 0 Then
             Dim headerFontSize As Integer = CInt(scaleFactor * DRAWING_TEXT_FONTSIZE_4)

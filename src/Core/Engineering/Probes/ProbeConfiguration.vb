@@ -1552,7 +1552,7 @@ Namespace Core.Engineering.Probes
             landavelPartNumber = Replace(landavelPartNumber, "<<Tagging_Symbol>>", taggingSymbol)
             landavelPartNumber = Replace(landavelPartNumber, "<<Tagging_Suffix>>", taggingSuffix)
 
-            ' NP#28(Acceptance) - Match lengths for T/W and Std NK bimetals but do not match lengths for Guarded NKs
+            ' Match lengths for T/W and Std NK bimetals but do not match lengths for Guarded NKs
             If bm IsNot Nothing Then
                 ' GetSensorLength does not read its bimetal connection-style argument, so this
                 ' equals the value written into <<Sensor_Length>> above.

@@ -29,7 +29,7 @@ Namespace Core.Engineering.Thermowells
 
             Dim p As ProcessConfiguration = ProcessConfiguration
             If Not String.IsNullOrEmpty(p.Id) Then
-                Dim tempC As String = "F"
+                Dim tempUnit As String = "F"
                 Dim tempPress As String = "psig"
                 Dim flowrate As String = "lb/h"
                 Dim velocity As String = "ft/s"
@@ -39,7 +39,7 @@ Namespace Core.Engineering.Thermowells
 
                 Dim viscosityValue As Double = p.FluidViscosity
                 If p.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
-                    tempC = "C"
+                    tempUnit = "C"
                     tempPress = "MPa"
                     flowrate = "kg/h"
                     velocity = "m/s"
@@ -53,7 +53,7 @@ Namespace Core.Engineering.Thermowells
                 rtn.Add(TextUtil.StripQuotes(p.ProcessFluidString))
                 rtn.Add(p.ProcessFluid.ToString)
                 rtn.Add(p.MaxTemperature)
-                rtn.Add(tempC)
+                rtn.Add(tempUnit)
                 rtn.Add(p.MaxPressure)
                 rtn.Add(tempPress)
                 ' The "G" marks the pressure as gauge and follows the pressure unit column.

@@ -18,15 +18,15 @@ Partial Public Class ThermowellDesignReport
             ' value. When _process is Nothing, both stay Nothing.
             Dim pMax As New Pair
             If _process IsNot Nothing Then
-                Dim pMaxMpa = _process.MaxPressure
+                Dim maxPressure = _process.MaxPressure
 
                 ' Non-metric input is taken as psi and converted to MPa for Second.
                 If _process.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
-                    pMax.First = EngineeringUtil.ConvertPressure(pMaxMpa, EngineeringUtil.PressureUnits.MPa, EngineeringUtil.PressureUnits.Psi)
-                    pMax.Second = pMaxMpa
+                    pMax.First = EngineeringUtil.ConvertPressure(maxPressure, EngineeringUtil.PressureUnits.MPa, EngineeringUtil.PressureUnits.Psi)
+                    pMax.Second = maxPressure
                 Else
-                    pMax.First = pMaxMpa
-                    pMax.Second = EngineeringUtil.ConvertPressure(pMaxMpa, EngineeringUtil.PressureUnits.Psi, EngineeringUtil.PressureUnits.MPa)
+                    pMax.First = maxPressure
+                    pMax.Second = EngineeringUtil.ConvertPressure(maxPressure, EngineeringUtil.PressureUnits.Psi, EngineeringUtil.PressureUnits.MPa)
                 End If
             End If
             Return pMax
@@ -38,14 +38,14 @@ Partial Public Class ThermowellDesignReport
         Get
             Dim density As New Pair
             If _process IsNot Nothing Then
-                Dim densityKgm3 = _process.FluidDensity
+                Dim fluidDensity = _process.FluidDensity
 
                 If _process.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
-                    density.First = EngineeringUtil.ConvertDensity(densityKgm3, EngineeringUtil.DensityUnits.KilogramPerCubicMeter, EngineeringUtil.DensityUnits.PoundPerCubicFoot)
-                    density.Second = densityKgm3
+                    density.First = EngineeringUtil.ConvertDensity(fluidDensity, EngineeringUtil.DensityUnits.KilogramPerCubicMeter, EngineeringUtil.DensityUnits.PoundPerCubicFoot)
+                    density.Second = fluidDensity
                 Else
-                    density.First = densityKgm3
-                    density.Second = EngineeringUtil.ConvertDensity(densityKgm3, EngineeringUtil.DensityUnits.PoundPerCubicFoot, EngineeringUtil.DensityUnits.KilogramPerCubicMeter)
+                    density.First = fluidDensity
+                    density.Second = EngineeringUtil.ConvertDensity(fluidDensity, EngineeringUtil.DensityUnits.PoundPerCubicFoot, EngineeringUtil.DensityUnits.KilogramPerCubicMeter)
                 End If
             End If
             Return density
@@ -57,17 +57,17 @@ Partial Public Class ThermowellDesignReport
         Get
             Dim velocity As New Pair
             If _process IsNot Nothing Then
-                Dim velocitykgm3 = _process.FluidVelocity
+                Dim fluidVelocity = _process.FluidVelocity
                 ' A process entered as a flow rate, with no velocity, gets its velocity from the flow
                 ' through the pipe bore, in the process's own units.
-                If velocitykgm3 <= 0 AndAlso _process.EnterAsFlow AndAlso _process.FlowRate > 0 AndAlso _process.Pipe.InnerRadius > 0 Then velocitykgm3 = ProcessConfiguration.GetVelocityFromFlowRate(_process, _process.FlowRate)
+                If fluidVelocity <= 0 AndAlso _process.EnterAsFlow AndAlso _process.FlowRate > 0 AndAlso _process.Pipe.InnerRadius > 0 Then fluidVelocity = ProcessConfiguration.GetVelocityFromFlowRate(_process, _process.FlowRate)
 
                 If _process.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
-                    velocity.First = EngineeringUtil.ConvertLength(velocitykgm3, EngineeringUtil.LengthUnits.Meter, EngineeringUtil.LengthUnits.Foot)
-                    velocity.Second = velocitykgm3
+                    velocity.First = EngineeringUtil.ConvertLength(fluidVelocity, EngineeringUtil.LengthUnits.Meter, EngineeringUtil.LengthUnits.Foot)
+                    velocity.Second = fluidVelocity
                 Else
-                    velocity.First = velocitykgm3
-                    velocity.Second = EngineeringUtil.ConvertLength(velocitykgm3, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter)
+                    velocity.First = fluidVelocity
+                    velocity.Second = EngineeringUtil.ConvertLength(fluidVelocity, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter)
                 End If
             End If
             Return velocity
@@ -78,14 +78,14 @@ Partial Public Class ThermowellDesignReport
         Get
             Dim viscosity As New Pair
             If _process IsNot Nothing Then
-                Dim viscositycP = _process.FluidViscosity
+                Dim fluidViscosity = _process.FluidViscosity
 
                 If _process.UnitStandard = EngineeringUtil.UnitStandards.Metric Then
-                    viscosity.First = EngineeringUtil.ConvertViscosity(viscositycP, EngineeringUtil.ViscosityUnits.cP, EngineeringUtil.ViscosityUnits.PoundForceSecondPerSquareFoot)
-                    viscosity.Second = viscositycP
+                    viscosity.First = EngineeringUtil.ConvertViscosity(fluidViscosity, EngineeringUtil.ViscosityUnits.cP, EngineeringUtil.ViscosityUnits.PoundForceSecondPerSquareFoot)
+                    viscosity.Second = fluidViscosity
                 Else
-                    viscosity.First = viscositycP
-                    viscosity.Second = EngineeringUtil.ConvertViscosity(viscositycP, EngineeringUtil.ViscosityUnits.PoundForceSecondPerSquareFoot, EngineeringUtil.ViscosityUnits.cP)
+                    viscosity.First = fluidViscosity
+                    viscosity.Second = EngineeringUtil.ConvertViscosity(fluidViscosity, EngineeringUtil.ViscosityUnits.PoundForceSecondPerSquareFoot, EngineeringUtil.ViscosityUnits.cP)
                 End If
             End If
             Return viscosity

@@ -22,7 +22,7 @@ Partial Public Class ThermowellDesignReport
     ''' </summary>
     Public ReadOnly Property TheoreticalMaximumUnsupportedLength As Pair
         Get
-            Dim tml_feet As New Pair
+            Dim maxUnsupportedLength As New Pair
             Dim _sb As New StringBuilder
 
             If Me._process IsNot Nothing Then
@@ -150,16 +150,16 @@ Partial Public Class ThermowellDesignReport
                     End If
                 End If
                 ' Example: 12 in gives 12 / 12 = 1 ft = 0.3048 m, so Second is 30.48 cm.
-                tml_feet.First = theo_max
-                tml_feet.Second = EngineeringUtil.ConvertLength(theo_max / 12, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter) * 100.0
+                maxUnsupportedLength.First = theo_max
+                maxUnsupportedLength.Second = EngineeringUtil.ConvertLength(theo_max / 12, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter) * 100.0
             End If
 
             ' The result is capped at 24 in, which is 2 ft or 60.96 cm.
-            If tml_feet.First > 24 Then
-                tml_feet.First = 24
-                tml_feet.Second = EngineeringUtil.ConvertLength(2.0!, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter) * 100.0
+            If maxUnsupportedLength.First > 24 Then
+                maxUnsupportedLength.First = 24
+                maxUnsupportedLength.Second = EngineeringUtil.ConvertLength(2.0!, EngineeringUtil.LengthUnits.Foot, EngineeringUtil.LengthUnits.Meter) * 100.0
             End If
-            Return tml_feet
+            Return maxUnsupportedLength
         End Get
     End Property
     ''' <summary>
