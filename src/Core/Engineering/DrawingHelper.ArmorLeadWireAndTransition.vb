@@ -82,7 +82,7 @@ Namespace Core.Engineering
 			End If
 
 			If s.SensorType = LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.ISensor.SensorTypes.BeadedThermocouple Then
-				Select Case DirectCast(s.BeadedThermocouple, BeadedThermocoupleProperties).LeadWireInsulationType
+				Select Case s.BeadedThermocouple.LeadWireInsulationType
 					Case BeadedThermocoupleProperties.LeadWireInsulationTypes.MulliteFishSpineBeads
 						wirePath &= "_FISH"
 				End Select
@@ -286,7 +286,7 @@ Namespace Core.Engineering
 			' All inch values here become pixels at 300 per inch times scaleFactor. The Integer
 			' return rounds to nearest, ties to even. At scale 1, 0.559 in gives 167.7, which
 			' becomes 168 px.
-			Return scaleFactor * 300.0# * flexOverlapInches
+			Return scaleFactor * DRAWING_DPI * flexOverlapInches
 		End Function
 
 		Private Shared Function GetArmorSpread(ByVal scaleFactor As Double, ByVal s As LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.StandardSensor) As Integer
@@ -300,7 +300,7 @@ Namespace Core.Engineering
 					armorSpreadInches = 1.5 * If(s.LeadWireCount Mod 2 = 0, 2, 1)
 				End If
 			End If
-			Return scaleFactor * 300.0# * armorSpreadInches
+			Return scaleFactor * DRAWING_DPI * armorSpreadInches
 		End Function
 
 		Private Shared Function GetLeadWireSpread(ByVal scaleFactor As Double, ByVal wireCount As Integer) As Integer
@@ -317,12 +317,12 @@ Namespace Core.Engineering
 
 		Private Shared Function GetLeadWire_BareEndThickness(ByVal scaleFactor As Double) As Integer
 			Dim bareEndThickness As Double = 0.04
-			Return scaleFactor * 300.0# * bareEndThickness
+			Return scaleFactor * DRAWING_DPI * bareEndThickness
 		End Function
 
 		Private Shared Function GetLeadWire_BareEndLength(ByVal scaleFactor As Double) As Integer
 			Dim bareEndLength As Double = 0.25
-			Return scaleFactor * 300.0# * bareEndLength
+			Return scaleFactor * DRAWING_DPI * bareEndLength
 		End Function
 
 		Private Shared Function GetLeadWire_BareEndOffset(ByVal scaleFactor As Double, ByVal s As LANDAVEL.Apps.Common.Core.Engineering.Assemblies.Sensors.StandardSensor) As Integer
@@ -331,7 +331,7 @@ Namespace Core.Engineering
 				' Works out to one pixel at scale 1, against three pixels for insulated wire.
 				bareEndOffset = 0.0033333333333333335 'Unsure what this value is based on, but whatever.
 			End If
-			Return scaleFactor * 300.0# * bareEndOffset
+			Return scaleFactor * DRAWING_DPI * bareEndOffset
 		End Function
 
 		Private Shared Function GetImage_Sensor_StandardSensor_Transition(ByVal scaleFactor As Double, _
@@ -370,7 +370,7 @@ Namespace Core.Engineering
 		Private Shared Function GetBellSpringOverlap(ByVal scaleFactor As Double) As Integer
 			' At scale 1 this is 9.375, which rounds to 9 px.
 			Dim bellSpringOverlapInches As Double = 1 / 32
-			Return scaleFactor * 300.0# * bellSpringOverlapInches
+			Return scaleFactor * DRAWING_DPI * bellSpringOverlapInches
 		End Function
 
 		''' <summary>
@@ -385,7 +385,7 @@ Namespace Core.Engineering
 
 			' Shifts below are kept in inches until the end. Pixel widths are divided by scale
 			' first so the final multiply restores them.
-			Dim scale As Double = scaleFactor * 300.0#
+			Dim scale As Double = scaleFactor * DRAWING_DPI
 
 			Select Case s.TaggingProperties.TagType
 				Case LANDAVEL.Apps.Common.Core.Engineering.Assemblies.AssemblyItemTaggingProperties.TagTypes.Sensor_SSTag
@@ -429,7 +429,7 @@ Namespace Core.Engineering
 							' For flex armor this replaces the value set for single-element
 							' sensors above.
 							tagLoopShift.First = (0 - tagElementWidth) / scale
-							If Not s.HasTransition And Not DirectCast(s.Transition, TransitionProperties).TransitionType = TransitionProperties.TransitionTypes.Cuttable Then
+							If Not s.HasTransition And Not s.Transition.TransitionType = TransitionProperties.TransitionTypes.Cuttable Then
 								tagLoopShift.First += 0.125
 							End If
 							Select Case s.Armor.ArmorType
@@ -536,7 +536,7 @@ Namespace Core.Engineering
 					threadOverlapInches = 3.0
 			End Select
 
-			Return scaleFactor * 300.0# * threadOverlapInches
+			Return scaleFactor * DRAWING_DPI * threadOverlapInches
 
 		End Function
 

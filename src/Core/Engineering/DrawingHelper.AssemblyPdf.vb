@@ -492,7 +492,7 @@ Partial Public NotInheritable Class DrawingHelper
       Dim nidDrawing As ImageDraw = GetImageDraw()
       ' At scale 1 the page is 3300 × 2550 pixels.
       Dim canvasHeight As Integer = DRAWING_STANDARD_HEIGHT * scaleFactor
-      Dim canvasWidth As Integer = 3300 * scaleFactor
+      Dim canvasWidth As Integer = DRAWING_STANDARD_WIDTH * scaleFactor
 
       nidDrawing.Canvas.Height = canvasHeight
       nidDrawing.Canvas.Width = canvasWidth

@@ -85,9 +85,9 @@ Partial Public NotInheritable Class DrawingHelper
             Dim strImageName As String = $"{FILEPATH_TEMPLATES_FITTINGS}{catalogPrefix}_{catalogSuffix}.png"
 
             Dim imgFitting As Image = GetImage(strImageName, scaleFactor)
-            Dim dietFittingElement As DrawingImageElement = CreateImageElement("Spring", imgFitting)
+            Dim springFittingElement As DrawingImageElement = CreateImageElement("Spring", imgFitting)
 
-            elements.Add(dietFittingElement)
+            elements.Add(springFittingElement)
         Else
             Dim headConnectionSizeCatalogSuffix As String = AttachingDeviceProperties.GetProcessNPTCatalogSymbol(s.ColdEndTermination.HeadConnectionSize)
             Dim standardProcessNPTSizeCatalogSuffix As String = AttachingDeviceProperties.GetProcessNPTCatalogSymbol(AttachingDeviceProperties.GetStandardProcessNPTSize)
@@ -645,7 +645,7 @@ Partial Public NotInheritable Class DrawingHelper
 
         End Select
 
-        Return scaleFactor * 300 * fittingThreadLengthValue
+        Return scaleFactor * DRAWING_DPI * fittingThreadLengthValue
 
     End Function
 
@@ -662,7 +662,7 @@ Partial Public NotInheritable Class DrawingHelper
             bayonetCapLengthValue = 0.325
         End If
 
-        Return scaleFactor * 300 * bayonetCapLengthValue
+        Return scaleFactor * DRAWING_DPI * bayonetCapLengthValue
 
     End Function
 

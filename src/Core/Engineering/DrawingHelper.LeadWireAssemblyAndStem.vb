@@ -105,7 +105,7 @@ Partial Public NotInheritable Class DrawingHelper
             If s.BeadedThermocouple.WireGaugeIsLarge Then
                 ' The Double result is rounded into an Integer. For example, scaleFactor 0.5 gives
                 ' 150 px between bead lines.
-                Dim roundedBeadFactor As Integer = scaleFactor * 300 * 1
+                Dim roundedBeadFactor As Integer = scaleFactor * DRAWING_DPI * 1
                 ' Counts how many bead lines fit in the stem length not taken by the tip. For
                 ' example, stemLength 1000, tip 100 and factor 150 give Floor(900 / 150) = 6.
                 Dim beadCount As Integer = Math.Floor((stemLength - tipElement.Width) / roundedBeadFactor)
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class DrawingHelper
         Else
             ' For example, scaleFactor 0.5 gives 200 px between the tip base and the rest of the
             ' stem.
-            tipPinToStemSegmentElement.Width = scaleFactor * 300 * (4 / 3)
+            tipPinToStemSegmentElement.Width = scaleFactor * DRAWING_DPI * (4 / 3)
             elements.Add(tipPinToStemSegmentElement)
 
             'Link sensor tip base to the tip-pin-to-stem segment image
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class DrawingHelper
             For i As Integer = 1 To breakSegmentCount
                 If i < breakSegmentCount Then
                     Dim tempElement As DrawingImageElement = CreateImageElement("StemElementForBreak" & i, GetImage_Sensor_StandardSensor_StemSegment(scaleFactor, s))
-                    tempElement.Width = scaleFactor * 300 * (1 / 3)
+                    tempElement.Width = scaleFactor * DRAWING_DPI * (1 / 3)
                     'Shift elements over before adding new lines
                     For Each info1 In elements
                         info1.X += tempElement.Width
@@ -255,7 +255,7 @@ Partial Public NotInheritable Class DrawingHelper
 
         ' Junction types not listed above give 0. For example, scaleFactor 0.5 with a weld pad
         ' gives 0.5 * 300 * 0.5 = 75 px.
-        Return (scaleFactor * 300 * tipOverlap)
+        Return (scaleFactor * DRAWING_DPI * tipOverlap)
     End Function
 
     'Returns pixel lengths for additional end lines if removable models
@@ -268,7 +268,7 @@ Partial Public NotInheritable Class DrawingHelper
 
         ' Only removable types get an extension. For example, scaleFactor 0.5 gives 50 px; all
         ' other types give 0.
-        Return (scaleFactor * 300 * overlap)
+        Return (scaleFactor * DRAWING_DPI * overlap)
     End Function
 
 

@@ -409,7 +409,7 @@ Namespace Core.Engineering
                 Dim stemTipGrooveElement As DrawingImageElement = DrawingImageElement.GetFirstElementByName(stemElements, "StemTipElement", False)
                 ' The stem elements must include StemTipElement. The OD arrows sit 100 *
                 ' scaleFactor (300 / 3) left of it, so 20 at scaleFactor 0.2.
-                Dim dimensionLOffsetHorizontalToTipGroove As Integer = stemTipGrooveElement.X - (scaleFactor * 300 * (1 / 3))
+                Dim dimensionLOffsetHorizontalToTipGroove As Integer = stemTipGrooveElement.X - (scaleFactor * DRAWING_DPI * (1 / 3))
                 Dim dimensionTipGrooveToTIPGrooveElement As DrawingImageElement = GetDrawingElement_Dimension_Outer(d, "arrows_od", scaleFactor, Orientations.Vertical, bendDiameter)
                 ' The arrows are centered on the common center line. A height of 40 with center
                 ' 200 gives Y 180.

@@ -280,10 +280,10 @@ Namespace Core.Engineering
         Private Shared Function GetProtectionTubeEndcapWidth(ByVal scaleFactor As Double, ByVal pt As Assemblies.Thermowells.ProtectionTube) As Integer
             'ref: LANDAVEL-ME-111-01 Protection Tubes.xlsx - "5P" tab:
             'Endcap length as scale factor of pt overall length to be consistent with image for Reporting
-            Dim w As Double = 65 / 300
+            Dim w As Double = 65 / DRAWING_DPI
             ' This equals scaleFactor × 65. At scaleFactor 0.5 that is 32.5, returned as 32
             ' because Integer conversion rounds halves to even.
-            Return scaleFactor * 300 * w
+            Return scaleFactor * DRAWING_DPI * w
         End Function
 
         Public Shared Function GetImage_MetalProtectionTube_Inset(ByVal scaleFactor As Double, ByVal insetWidth As Integer, ByVal tube As Assemblies.Thermowells.ProtectionTube, ByVal displaySettings As DisplaySettings) As Image

@@ -167,11 +167,11 @@ Namespace Core.Engineering.Assemblies.Thermowells
             Dim options As New List(Of GenericObject)
             For Each fReq As FlangeFacing In [Enum].GetValues(GetType(FlangeFacing))
                 If fReq <> FlangeFacing.Other Then
-                    Dim add = CStr(True)
+                    Dim add = True
                     Select Case fReq
                         Case FlangeFacing.VanStone, FlangeFacing.VanStone_Lapping
                             If thermowellType = Thermowell.ThermowellTypes.SwiftWell Then
-                                add = CStr(False)
+                                add = False
                             End If
                     End Select
                     If add Then

@@ -19,9 +19,6 @@ Namespace Core.Engineering.Substances.Fluids
 #End Region
 
 #Region " Constants "
-        ''' <summary>
-        ''' Regions 1, 2 and 5 repeat this value as the literal 0.461526D, so keep them equal.
-        ''' </summary>
         Private Const SPECIFIC_GAS_CONSTANT As Decimal = 0.461526D  '(kJ/kg.K) 
 
 #End Region
@@ -255,7 +252,7 @@ Namespace Core.Engineering.Substances.Fluids
                     ' v = R·T·π·γπ/p with π = p/16.53 reduces to R·T·γπ/16.53. Since kJ/(kg·MPa)
                     ' equals 10⁻³ m³/kg, the result is divided by 1000. At 300 K and 3 MPa this
                     ' yields about 0.001002 m³/kg.
-                    result = 0.461526D * tempK / 16.53 * sum / 1000
+                    result = SPECIFIC_GAS_CONSTANT * tempK / 16.53 * sum / 1000
                 Case ThermodynamicRegions.Region2 'IAPWS IF97 Table 10 (Region 2)
                     Dim sum As Decimal
                     For index = 0 To I.Count - 1
@@ -265,65 +262,65 @@ Namespace Core.Engineering.Substances.Fluids
                     Next
                     ' v = R·T·(1/p + γʳπ), with /1000 converting kJ/(kg·MPa) to m³/kg. A pressure
                     ' of zero throws a divide-by-zero here.
-                    result = 0.461526D * tempK * (sum + 1 / absolutePressureMPa) / 1000
+                    result = SPECIFIC_GAS_CONSTANT * tempK * (sum + 1 / absolutePressureMPa) / 1000
                 Case ThermodynamicRegions.Region3 'IAPWS IF97 Table 32 (Region 3)
-                    Dim d_m3PerKg As Decimal
-                    Dim d_m3PerKg_Step As Decimal
-                    d_m3PerKg = 0.001D
-                    d_m3PerKg_Step = 0.001D
+                    Dim reducedDensity As Decimal
+                    Dim reducedDensityStep As Decimal
+                    reducedDensity = 0.001D
+                    reducedDensityStep = 0.001D
 
                     ' The first Region 3 coefficient multiplies ln δ, whose δ-derivative is
                     ' n(0)/δ. It is kept apart, so the series loops start at index 1.
-                    Dim base_n_over_d_m3 = n(0) / d_m3PerKg
+                    Dim base_n_over_reducedDensity = n(0) / reducedDensity
                     Dim Base_Pi_Sum As Decimal
                     For ii = 1 To I.Count - 1
-                        Base_Pi_Sum += n(ii) * I(ii) * (d_m3PerKg) ^ (I(ii) - 1) * (647.096 / (tempK)) ^ J(ii)
+                        Base_Pi_Sum += n(ii) * I(ii) * (reducedDensity) ^ (I(ii) - 1) * (647.096 / (tempK)) ^ J(ii)
                     Next
 
                     Dim Slider_P_MPa As Decimal
                     ' Region 3 gives pressure from density as p = ρ·R·T·δ·φδ with ρ = 322·δ kg/m³.
-                    ' So δ²·T·R·φδ·322 yields kPa, and /1000 turns it into MPa. Here d_m3PerKg
+                    ' So δ²·T·R·φδ·322 yields kPa, and /1000 turns it into MPa. Here reducedDensity
                     ' holds the reduced density δ, not a volume.
-                    Slider_P_MPa = (d_m3PerKg) ^ 2 * tempK * SPECIFIC_GAS_CONSTANT * (Base_Pi_Sum + base_n_over_d_m3) * 322 / 1000  'from table on page 33
+                    Slider_P_MPa = (reducedDensity) ^ 2 * tempK * SPECIFIC_GAS_CONSTANT * (Base_Pi_Sum + base_n_over_reducedDensity) * 322 / 1000  'from table on page 33
                     ' Steps δ upward from 0.001 and stops at the first δ whose computed pressure
                     ' reaches the target. δ is never stepped down.
                     While (Slider_P_MPa < absolutePressureMPa)
                         ' Above δ = 1 the step doubles to 0.002, which halves the iterations but
                         ' coarsens the result.
-                        If (d_m3PerKg > 1) Then d_m3PerKg_Step = 0.002D
-                        d_m3PerKg += d_m3PerKg_Step
+                        If (reducedDensity > 1) Then reducedDensityStep = 0.002D
+                        reducedDensity += reducedDensityStep
                         ' Caps the search at δ = 10000, so a target pressure that is never reached
                         ' still ends the loop.
-                        If (d_m3PerKg > 10000) Then Exit While
-                        base_n_over_d_m3 = n(0) / d_m3PerKg
+                        If (reducedDensity > 10000) Then Exit While
+                        base_n_over_reducedDensity = n(0) / reducedDensity
 
                         Base_Pi_Sum = 0
                         For ii = 1 To I.Count - 1
-                            Base_Pi_Sum += n(ii) * I(ii) * (d_m3PerKg) ^ (I(ii) - 1) * (647.096 / (tempK)) ^ J(ii)
+                            Base_Pi_Sum += n(ii) * I(ii) * (reducedDensity) ^ (I(ii) - 1) * (647.096 / (tempK)) ^ J(ii)
                         Next
 
                         ' The ^ operator works in Double, and the result is converted to Decimal
                         ' on assignment. A value beyond Decimal's range throws, and the search
                         ' stops at the current δ.
                         Try
-                            Slider_P_MPa = (d_m3PerKg) ^ 2 * tempK * SPECIFIC_GAS_CONSTANT * (Base_Pi_Sum + base_n_over_d_m3) * 322 / 1000  'from table on page 33
+                            Slider_P_MPa = (reducedDensity) ^ 2 * tempK * SPECIFIC_GAS_CONSTANT * (Base_Pi_Sum + base_n_over_reducedDensity) * 322 / 1000  'from table on page 33
                         Catch ex As Exception
                             Exit While
                         End Try
                     End While
                     ' Undoes the last increment, which either reached the target pressure or hit
                     ' the overflow or the cap.
-                    d_m3PerKg -= d_m3PerKg_Step
+                    reducedDensity -= reducedDensityStep
                     ' Specific volume is 1/(322·δ) m³/kg. For example, δ = 1 gives 1/322 ≈
                     ' 0.003106 m³/kg.
-                    result = 1 / (322 * d_m3PerKg) 'specific volume
+                    result = 1 / (322 * reducedDensity) 'specific volume
                 Case ThermodynamicRegions.Region5 'IAPWS IF97 Table 43 (Region 5)
                     Dim sum As Decimal
                     For index = 0 To I.Count - 1
                         ' Same form as Region 2, but with τ = 1000/T.
                         sum += n(index) * I(index) * (absolutePressureMPa) ^ (I(index) - 1) * (1000.0D / tempK) ^ J(index)
                     Next
-                    result = 0.461526D * tempK * (1 / absolutePressureMPa + sum) / 1000
+                    result = SPECIFIC_GAS_CONSTANT * tempK * (1 / absolutePressureMPa + sum) / 1000
             End Select
             Return result
         End Function
