@@ -487,14 +487,17 @@ Namespace Core.Engineering.Materials
 
 
         ''' <summary>
-        ''' These lists are filled only by InitializeTransportCoefficients, which Mu_0 and Mu_1
-        ''' call when the lists are still Nothing. Each construction rebuilds
-        ''' them with the same values.
+        ''' These lists are filled once, by InitializeTransportCoefficients from the shared
+        ''' constructor, so Mu_0 and Mu_1 can be called before any instance exists.
         ''' </summary>
         Private Shared H_i As List(Of Double) = Nothing
         Private Shared H_ij As List(Of Double) = Nothing
         Private Shared i_i As List(Of Integer) = Nothing
         Private Shared j_i As List(Of Integer) = Nothing
+
+        Shared Sub New()
+            InitializeTransportCoefficients()
+        End Sub
 
         Private Shared Sub InitializeTransportCoefficients()
 
@@ -542,9 +545,6 @@ Namespace Core.Engineering.Materials
         End Sub
 
         Public Sub CalculateTransportProperties()
-            'coefficients
-            InitializeTransportCoefficients()
-
             ' An empty density Pair converts to 0 through CDbl, so an unclassified state still
             ' gets a viscosity of Mu_0 × 0.055071.
             _viscosity = Water.GetViscocity(_tempK, CDbl(Density.Second))
@@ -566,7 +566,6 @@ Namespace Core.Engineering.Materials
                 Dim Theta As Decimal = tempK / 647.226#
 
                 Dim Term1 As Double = 0
-                If H_i Is Nothing Then InitializeTransportCoefficients()
                 For k As Integer = 0 To H_i.Count - 1
                     Term1 = Term1 + (H_i(k) / (Theta ^ k))
                 Next
@@ -580,7 +579,6 @@ Namespace Core.Engineering.Materials
                 Dim Theta As Decimal = tempK / 647.226#
                 Dim Density As Decimal = densityMetric / 317.763
                 Dim Term1 As Double = 0
-                If H_ij Is Nothing Then InitializeTransportCoefficients()
                 For k As Integer = 0 To H_ij.Count - 1
                     ' Density here is density/317.763. With Theta = 1 and reduced density 1, every
                     ' power base is zero and 0^0 is 1, so only the first entry survives: Mu_1 =
