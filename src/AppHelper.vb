@@ -125,7 +125,6 @@ Public NotInheritable Class AppHelper
 			If Not System.IO.File.Exists(physicalPath & "/" & file.FullName) Then
 				Using stream As New FileStream(physicalPath & "/" & file.FullName, FileMode.Create)
 					stream.Write(file.BinaryContent, 0, file.BinaryContent.Length)
-					stream.Close()
 				End Using
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Complete))
 			Else
@@ -149,7 +148,6 @@ Public NotInheritable Class AppHelper
 			If Not File.Exists(physicalPath & "/" & fileName) Then
 				Using stream As New FileStream(physicalPath & "/" & fileName, FileMode.Create)
 					ms.WriteTo(stream)
-					stream.Close()
 				End Using
 				result.Entries.Add(New ActionResultItem("DiskStorageResult", ActionResultItem.ActionStatus.Complete))
 			Else
