@@ -249,6 +249,12 @@ Public Class ThermowellTests
         Near(0.00100215168, CDbl(New Water(300, 3).SpecificVolume.Second), 0.000001)
         Near(39.4913866, CDbl(New Water(300, 0.0035).SpecificVolume.Second), 0.000001)
         Near(1.38455354, CDbl(New Water(1500, 0.5).SpecificVolume.Second), 0.000001)
+        ' The shared function loads the region it is given, whatever an instance loaded before.
+        Near(0.00100215168, CDbl(Water.GetSpecificVolume(300, 3, Water.ThermodynamicRegions.Region1).Second), 0.000001)
+        ' 640 K, 20.4 MPa is liquid just above saturation (20.27 MPa): region 3 gives 486.5 kg/m³,
+        ' not the 192.6 kg/m³ of the vapor branch. The Substances copy agrees (30.37 lb/ft³).
+        Near(486.5, CDbl(New Water(640, 20.4).Density.Second))
+        Near(30.37, CDbl(New Substances.Fluids.Water(1152, CDec(ConvertPressure(20.4, PressureUnits.MPa, PressureUnits.Psi))).Density))
         ' The Decimal-based Substances copy stores Rankine and psia; the same state reads back alike.
         Dim s = Substances.Fluids.Steam.GetSteam(400, 100, UnitStandards.English)
         Near(477.594, CDbl(s.AbsoluteTemperature_Kelvin), 0.0001)

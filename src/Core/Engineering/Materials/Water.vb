@@ -96,7 +96,7 @@ Namespace Core.Engineering.Materials
         ''' </summary>
         ''' <remarks>
         ''' </remarks>
-        Private Sub InitializeThermodynamicCoefficients()
+        Private Shared Sub InitializeThermodynamicCoefficients(tdRegion As ThermodynamicRegions)
 
             ' initialize the default values
 
@@ -107,7 +107,7 @@ Namespace Core.Engineering.Materials
             ' Each region's I, J and n lists must stay index-aligned and equal in length: Region1
             ' has 34 entries, Region2 43, Region3 40 and Region5 5. Unknown leaves all three
             ' empty.
-            Select Case _tdRegion
+            Select Case tdRegion
                 Case ThermodynamicRegions.Region1
                     'retrieve the appropriate coefficients
 
@@ -320,24 +320,19 @@ Namespace Core.Engineering.Materials
         Private _tdRegion As ThermodynamicRegions
         Private Const R As Double = 0.461526# '(kJ)/(kg*K)
         ''' <summary>
-        ''' I, J and n are Shared, so every instance and every Shared caller reads the coefficients
-        ''' of whichever region was loaded last. GetSpecificVolume and GetDensity give meaningful
-        ''' results only when the region passed in matches that load.
+        ''' I, J and n are per thread. GetSpecificVolume, and so GetDensity, loads them for the
+        ''' region it is given before reading them, so concurrent callers do not share a load.
         ''' </summary>
-        Private Shared I, J As List(Of Integer)
-        Private Shared n As List(Of Double)
+        <ThreadStatic> Private Shared I, J As List(Of Integer)
+        <ThreadStatic> Private Shared n As List(Of Double)
 
 
         ''' <summary>
-        ''' The region must be stored before InitializeThermodynamicCoefficients selects on it, and
-        ''' the coefficients must be loaded before GetSpecificVolume reads them.
+        ''' GetSpecificVolume loads the coefficients of the region stored here.
         ''' </summary>
         Private Sub CalculateThermodynamicProperties()
 
             _tdRegion = GetThermodynamicRegion(_tempK, _absolutePressureMPa)
-
-            'initialize the coefficients
-            InitializeThermodynamicCoefficients()
 
             _specificVolume = GetSpecificVolume(_tempK, _absolutePressureMPa, _tdRegion)
 
@@ -356,6 +351,8 @@ Namespace Core.Engineering.Materials
             Dim ret As New Pair()
             Dim k As Integer
 
+            'initialize the coefficients
+            InitializeThermodynamicCoefficients(thermodynamicRegion)
 
             Select Case thermodynamicRegion
                 Case ThermodynamicRegions.Region1
@@ -389,6 +386,10 @@ Namespace Core.Engineering.Materials
                     'Could not validate, however.  Using an iterative solution provided here
                     Dim pseudoVolume As Double = 0.001 'm^3 - initial pseudo volume (water is much more dense than steam)
                     Dim pseudoVolDelta As Double = 0.001 'm^3
+                    ' Below the critical temperature a pressure above saturation means liquid. Its
+                    ' search starts at x = 1, the critical density, past the vapor branch of the
+                    ' isotherm, which also reaches pressures a little above saturation.
+                    If tempK < 647.096 AndAlso absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK) Then pseudoVolume = 1
 
                     ' n(0) is used in the n(0)/x term rather than in the sum, which is why the
                     ' loops start at k = 1.

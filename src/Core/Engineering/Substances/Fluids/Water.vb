@@ -51,11 +51,12 @@ Namespace Core.Engineering.Substances.Fluids
         ''' <summary>
         ''' I, J and n are parallel lists: one index gives one term's two exponents and its
         ''' coefficient. Each region's three lists must stay the same length (34, 43, 40 and 5
-        ''' entries). Being Shared, they hold whichever region any instance loaded last.
+        ''' entries). They are per thread, so each holds the region its own thread loaded last and
+        ''' concurrent instances do not rebuild each other's lists.
         ''' </summary>
-        Private Shared I As List(Of Integer)
-        Private Shared J As List(Of Integer)
-        Private Shared n As List(Of Double)
+        <ThreadStatic> Private Shared I As List(Of Integer)
+        <ThreadStatic> Private Shared J As List(Of Integer)
+        <ThreadStatic> Private Shared n As List(Of Double)
 
         ''' <summary>
         ''' Unknown matches no case and leaves all three lists empty.
@@ -268,6 +269,10 @@ Namespace Core.Engineering.Substances.Fluids
                     Dim reducedDensityStep As Decimal
                     reducedDensity = 0.001D
                     reducedDensityStep = 0.001D
+                    ' Below the critical temperature a pressure above saturation means liquid. Its
+                    ' search starts at the critical density (δ = 1), past the vapor branch of the
+                    ' isotherm, which also reaches pressures a little above saturation.
+                    If tempK < 647.096D AndAlso absolutePressureMPa > GetSaturationPressureAlongR1_R2Boundary(tempK) Then reducedDensity = 1D
 
                     ' The first Region 3 coefficient multiplies ln δ, whose δ-derivative is
                     ' n(0)/δ. It is kept apart, so the series loops start at index 1.
@@ -282,7 +287,7 @@ Namespace Core.Engineering.Substances.Fluids
                     ' So δ²·T·R·φδ·322 yields kPa, and /1000 turns it into MPa. Here reducedDensity
                     ' holds the reduced density δ, not a volume.
                     Slider_P_MPa = (reducedDensity) ^ 2 * tempK * SPECIFIC_GAS_CONSTANT * (Base_Pi_Sum + base_n_over_reducedDensity) * 322 / 1000  'from table on page 33
-                    ' Steps δ upward from 0.001 and stops at the first δ whose computed pressure
+                    ' Steps δ upward from its start and stops at the first δ whose computed pressure
                     ' reaches the target. δ is never stepped down.
                     While (Slider_P_MPa < absolutePressureMPa)
                         ' Above δ = 1 the step doubles to 0.002, which halves the iterations but
@@ -326,10 +331,10 @@ Namespace Core.Engineering.Substances.Fluids
         End Function
 
         'IAWPS IF97 tempature dependent dynamic viscosity equations
-        Private Shared H_i As List(Of Decimal)
-        Private Shared H_ij As List(Of Decimal)
-        Private Shared i_i As List(Of Integer)
-        Private Shared j_i As List(Of Integer)
+        <ThreadStatic> Private Shared H_i As List(Of Decimal)
+        <ThreadStatic> Private Shared H_ij As List(Of Decimal)
+        <ThreadStatic> Private Shared i_i As List(Of Integer)
+        <ThreadStatic> Private Shared j_i As List(Of Integer)
 
         ''' <summary>
         ''' H_i holds four ideal-gas viscosity terms. i_i, j_i and H_ij are parallel lists of 19
