@@ -67,6 +67,9 @@ Public Class AssemblyTests
         Dim s = Thermocouple(Mat("316 SS", "K"))
         ' The head's standard terminal block adds no "OG" item.
         Assert.Equal("1K3BKG12""L2P336""ZZL", s.LANDAVELPartNumber)
+        ' A stainless indicating head maps to the stainless explosion-proof head.
+        Assert.Equal(ColdEndTermination.Heads.ExpProof_316SS,
+                     ColdEndTermination.GetAssociatedNonIndicatingHead(ColdEndTermination.Heads.ExpProof_316SS_Indicating, ColdEndTermination.Heads.ExpProof_Aluminum))
         Dim info = s.GetCatalogInfo()
         Assert.Equal("SC/1/Thermocouple", info.SectionCode & "/" & info.ProductCode & "/" & info.ProductDescription)
         Assert.Equal("Option_1=1|Option_2=K|Option_3=3|Option_4=B|Option_5=K|Option_6=G|Option_7=12""|Option_8=L2|Option_9=P|Option_10=3[36""]|Option_11=Z|Option_12=Z|Option_13=L|Option_14=",
@@ -92,6 +95,11 @@ Public Class AssemblyTests
         rtd.Armor.ArmorType = ArmorProperties.ArmorTypes.FlexArmor_SS_1875
         Assert.Equal("SC/3", rtd.GetCatalogInfo().SectionCode & "/" & rtd.GetCatalogInfo().ProductCode)
         Assert.Equal("3ESBNK6""XZZZAYZA; X: MaxTempAtTip=Unspecified", rtd.LANDAVELPartNumber)
+        ' An Other tip construction carries its description.
+        rtd.MeasuringJunction.MeasuringJunctionType = MeasuringJunctionProperties.MeasuringJunctionTypes.Other
+        rtd.MeasuringJunction.MeasuringJunctionDescription = "Spring tip"
+        Assert.Contains("Tip Constr.=Spring tip", rtd.LANDAVELPartNumber)
+        rtd.MeasuringJunction.MeasuringJunctionType = MeasuringJunctionProperties.MeasuringJunctionTypes.Ungrounded : rtd.MeasuringJunction.MeasuringJunctionDescription = String.Empty
         Dim metric As New DisplaySettings With {.EnvironmentUnits = EU.UnitStandards.Metric}
         Assert.Equal("RTD; 100 Ω, α=0.00385, ±0.15°C Accuracy at 0°C; Single Element, Standard Construction; OD=1/4"", L=6""; Armor[0.188"" ID SS Flex Armor]; Cold-End[Bare Ends]",
                      rtd.Description(metric))
@@ -198,10 +206,15 @@ Public Class AssemblyTests
         Dim s = Thermocouple(New Material("Test Alloy"))
         Dim partNumber = s.LANDAVELPartNumber
         Assert.Equal("1K3BXG12""L2P336""ZZL; X: Sheath Mat.=Test Alloy", partNumber)
+        ' Calibration contacts and a report interval are kept even without points.
+        s.CalibrationContacts.Add(New LANDAVEL.Apps.Common.Core.ContactInfo With {.FirstName = "Lee"})
+        s.CalibrationReportInterval = 50
         Dim graph = s.ObjectGraph
         Dim loaded As IAssemblyItem = Activator.CreateInstance(Type.GetType(CStr(graph("TypeClass")) & ", LANDAVEL.Apps"))
         CType(loaded, StandardSensor).FillFromObjectGraph(graph)
         Assert.Equal(partNumber, loaded.LANDAVELPartNumber)
+        Assert.Equal("Lee", CType(loaded, StandardSensor).CalibrationContacts.Single.FirstName)
+        Assert.Equal(50.0, CType(loaded, StandardSensor).CalibrationReportInterval)
 
         Dim a As New Assembly
         a.Items.Add(ThreadedWell())

@@ -804,7 +804,8 @@ Public Class ColdEndTermination
     End Function
     Public Shared Function GetHeadMaterialType(ByVal head As Heads) As HeadMaterialTypes
         Select Case head
-            Case Heads.ScrewCover_316SS, Heads.ExpProof_316SS, Heads.ExpProof_316SS_ATEX
+            Case Heads.ScrewCover_316SS, Heads.ExpProof_316SS, Heads.ExpProof_316SS_ATEX,
+                 Heads.ExpProof_316SS_Indicating, Heads.ExpProof_316SS_Indicating_ABB
                 Return HeadMaterialTypes.StainlessSteel
             Case Heads.ScrewCover_CastIron, Heads.ExpProof_CastIron
                 Return HeadMaterialTypes.CastIron

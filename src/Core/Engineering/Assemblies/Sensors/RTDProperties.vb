@@ -420,6 +420,9 @@ Namespace Core.Engineering.Assemblies.Sensors
                                     tipConstruction_Symbol,
                                     "TipConstruction",
                                     "Tip Constr.")
+            If Not String.IsNullOrEmpty(mjp.MeasuringJunctionDescription) Then
+                tipConstruction_Details.Add(mjp.MeasuringJunctionDescription)
+            End If
             If tipConstruction_Item.CatalogSymbol.Contains("X") Then
                 tipConstruction_Item.Description = TextUtil.JoinFromListOfString(tipConstruction_Details, ", ")
             End If

@@ -274,10 +274,9 @@ Namespace Core.Engineering.Assemblies.Sensors
 
         Public ReadOnly Property HasCalibrationData As Boolean
             Get
-                ' Only points and the two range ends count here. A report interval or contacts set
-                ' without any of these are not written by ObjectGraph, because the whole
-                ' CalibrationOptions block is skipped.
-                Return _calibrationPoints.Count > 0 Or _calibrationRange_Start.HasValue Or _calibrationRange_End.HasValue
+                ' Points, the two range ends, a report interval or contacts each count, so
+                ' ObjectGraph writes the CalibrationOptions block whenever any of them is set.
+                Return _calibrationPoints.Count > 0 Or _calibrationRange_Start.HasValue Or _calibrationRange_End.HasValue Or _calibrationReportInterval > 0 Or _calibrationContacts.Count > 0
             End Get
         End Property
 

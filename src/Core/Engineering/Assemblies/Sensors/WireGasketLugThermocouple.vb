@@ -355,11 +355,11 @@ Namespace Core.Engineering.Assemblies.Sensors
 
         Private _wireInsulationIsStranded As Boolean
 
-        Public Property WireInsulationIsStranded As WireInsulationTypes
+        Public Property WireInsulationIsStranded As Boolean
             Get
                 Return _wireInsulationIsStranded
             End Get
-            Set(ByVal value As WireInsulationTypes)
+            Set(ByVal value As Boolean)
                 _wireInsulationIsStranded = value
             End Set
         End Property
