@@ -57,9 +57,12 @@ Public Class App
         Dim ar As System.Runtime.Remoting.Messaging.AsyncResult = r
         Dim aDelegate As LogMemberActivity_Delegate = ar.AsyncDelegate
         ' EndInvoke has to be called once for each BeginInvoke to release the call's
-        ' resources. It rethrows, on the pool thread, any exception raised inside
-        ' LogMemberActivity.
-        Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
+        ' resources. It rethrows any exception raised inside LogMemberActivity; on this pool
+        ' thread nothing else would catch it, and the worker process would stop.
+        Try
+            Dim actionResult As ActionResult = aDelegate.EndInvoke(ar)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Public Function LogMemberActivity(ByVal activity As LANDAVELMemberActivity) As ActionResult

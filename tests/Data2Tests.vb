@@ -213,6 +213,10 @@ Public Class Data2Tests
         Assert.Equal(qr.Id, qrBack.Id)
         Assert.False(accessError)
         Assert.Equal(4, qrBack.Items.Single.Quantity)
+        ' A fractional quantity comes back whole from JSON.
+        Dim itemCopy As New QuoteRequestItem
+        itemCopy.FillFromObjectGraph(New QuoteRequestItem With {.Quantity = 2.5}.ObjectGraph)
+        Assert.Equal(2.5, itemCopy.Quantity)
         qrBack.Status = QuoteRequest.RequestStatus.Closed
         db.UpdateQuoteRequest(qrBack, user)
         Assert.Equal(qr.Id, qrBack.Id)

@@ -358,6 +358,13 @@ Public Class WebTests
         TelerikUtil.SelectComboBoxValue(combo, "99")
         Assert.Equal("none", TelerikUtil.GetSelectedValue(combo, "0", "none"))
         Assert.False(TelerikUtil.HasValue(combo, "0"))
+        ' A value in no item selects the first one.
+        Dim dropDown As New RadDropDownList()
+        For Each v In {"a", "b"}
+            dropDown.Items.Add(New DropDownListItem With {.Text = v, .Value = v})
+        Next
+        TelerikUtil.SelectDropdownListValue(dropDown, "zz")
+        Assert.Equal(0, dropDown.SelectedIndex)
 
         Dim list As New RadListBox()
         For Each v In {"a", "b", "c"}

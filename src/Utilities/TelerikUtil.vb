@@ -631,8 +631,8 @@ Public NotInheritable Class TelerikUtil
             Next
         End If
 
-        ' Always select something initially
-        ddl.SelectedIndex = idx
+        ' Always select something initially: without a match, the first item.
+        ddl.SelectedIndex = If(idx < ddl.Items.Count, idx, 0)
 
     End Sub
 

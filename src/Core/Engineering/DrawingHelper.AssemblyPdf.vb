@@ -342,8 +342,9 @@ Partial Public NotInheritable Class DrawingHelper
          ' setting.
          If Mode_Debug Then nidDrawing.Save(HostingEnvironment.MapPath("~" & ConfigurationManager.AppSettings("DataTempStoragePath") & tempImageFilename & ".png"))
          nidDrawing.Save(streamNID)
+         ' GDI+ needs the source stream to stay open for the lifetime of an Image made by
+         ' Image.FromStream, so the stream is not closed here.
          image_element = Image.FromStream(streamNID)
-         streamNID.Close()
       End If
 
       Return image_element

@@ -231,7 +231,7 @@ Namespace Core.Sales
             _quoteRequestId = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "QuoteRequestId"))
             _assemblySettings.FillFromObjectGraph(JObject.Parse(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblySettings", New JObject().ToString)), keyPrefix)
             _partNumber = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "PartNumber")
-            _quantity = TextUtil.ParseInt(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Quantity"))
+            _quantity = TextUtil.ParseDbl(AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Quantity"))
             Notes = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "Notes")
 
             Dim jProduct As String = AppHelper.ParseJSONObjectValue(jObj, keyPrefix & "AssemblyItem")

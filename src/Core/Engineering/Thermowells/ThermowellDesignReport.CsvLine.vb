@@ -412,7 +412,8 @@ Namespace Core.Engineering.Thermowells
             Next
             If vortexPinP3AtRoot IsNot Nothing Then
                 ' When the status cannot be determined, the first column carries the entry's notes
-                ' joined by ", " in place of the value. The limit and status columns read "N/A".
+                ' joined by "; " in place of the value, as the line applies no quoting. The limit
+                ' and status columns read "N/A".
                 If vortexPinP3AtRoot.StatusCanBeDetermined Then
                     rtn.Add(Math.Round(vortexPinP3AtRoot.Value, 2))
                     rtn.Add(Math.Round(vortexPinP3AtRoot.Limit, 2))
@@ -420,7 +421,7 @@ Namespace Core.Engineering.Thermowells
                     status = vortexPinP3AtRoot.Status
                     rtn.Add(status.ToString)
                 Else
-                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP3AtRoot.Notes, ", "))
+                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP3AtRoot.Notes, "; "))
                     rtn.Add("N/A")
                     rtn.Add(velocityVortexStressRatingUnits)
                     rtn.Add("N/A")
@@ -440,7 +441,7 @@ Namespace Core.Engineering.Thermowells
                     status = vortexPinP2AtRoot.Status
                     rtn.Add(status.ToString)
                 Else
-                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP2AtRoot.Notes, ", "))
+                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP2AtRoot.Notes, "; "))
                     rtn.Add("N/A")
                     rtn.Add(velocityVortexShearStressRatingUnits)
                     rtn.Add("N/A")
@@ -468,7 +469,7 @@ Namespace Core.Engineering.Thermowells
                     status = vortexPinP4AtRoot.Status
                     rtn.Add(status.ToString)
                 Else
-                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP4AtRoot.Notes, ", "))
+                    rtn.Add(TextUtil.JoinFromListOfString(vortexPinP4AtRoot.Notes, "; "))
                     rtn.Add("N/A")
                     rtn.Add(velocityLANDAVELStressRatingUnits)
                     rtn.Add("N/A")
@@ -494,7 +495,7 @@ Namespace Core.Engineering.Thermowells
                     status = vortexFrequencyWakeInline.Status
                     rtn.Add(status.ToString)
                 Else
-                    rtn.Add(TextUtil.JoinFromListOfString(vortexFrequencyWakeInline.Notes, ", "))
+                    rtn.Add(TextUtil.JoinFromListOfString(vortexFrequencyWakeInline.Notes, "; "))
                     rtn.Add("N/A")
                     rtn.Add(velocityLANDAVELFrequencyUnits)
                     rtn.Add("N/A")
@@ -517,7 +518,7 @@ Namespace Core.Engineering.Thermowells
                     status = landavelPinP3AtRoot.Status
                     rtn.Add(status.ToString)
                 Else
-                    rtn.Add(TextUtil.JoinFromListOfString(landavelPinP3AtRoot.Notes, ", "))
+                    rtn.Add(TextUtil.JoinFromListOfString(landavelPinP3AtRoot.Notes, "; "))
                     rtn.Add("N/A")
                 End If
 
