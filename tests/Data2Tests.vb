@@ -213,7 +213,7 @@ Public Class Data2Tests
         Assert.Equal(qr.Id, qrBack.Id)
         Assert.False(accessError)
         Assert.Equal(4, qrBack.Items.Single.Quantity)
-        ' A fractional quantity comes back whole from JSON.
+        ' A fractional quantity comes back unchanged from JSON.
         Dim itemCopy As New QuoteRequestItem
         itemCopy.FillFromObjectGraph(New QuoteRequestItem With {.Quantity = 2.5}.ObjectGraph)
         Assert.Equal(2.5, itemCopy.Quantity)
