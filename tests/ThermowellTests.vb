@@ -62,10 +62,11 @@ Public Class ThermowellTests
     <Fact>
     Public Sub RatesThermowellDesign_InEnglishAndMetricUnits()
         ' 1" NPT tapered well, U = L = 4.5", Q = 7/8", B = 5/8", d = 0.26", t = 1/4", water at 10 ft/s.
-        ' Re = 7.02e4, St = 0.188, fs = St·V/B = 36.09 Hz; fa = (1.875²/2π)√(EI/m)/L² with I, m at A
-        ' = 1222.5 Hz; Hf 1.3194, Has 0.98366, Haf 0.93792, Hc = 1 − 0.9·A/L = 0.825 → fnc = 1227.7 Hz,
-        ' in-line limit 0.4·fnc = 491.1 Hz. Sa = (28.138e6/28.3e6)·5400 = 5369.2 psi; oscillating root
-        ' stress 2.3·√(SL²+SD²) = 170.1 psi; von Mises 104.3 psi < 1.5·20 ksi; shank rating 7252.9 psi.
+        ' Re = 7.02e4, St = 0.188, fs = St·V/B = 36.09 Hz; fa = (1.875²/2π)√(EI/m)/L² with I, m at
+        ' Da = (A + B)/2 = 3/4" = 1063.3 Hz; Hf 1.3237, Has 0.97695, Haf 0.93792, Hc = 1 − 0.9·A/L =
+        ' 0.825 → fnc = 1064.0 Hz, in-line limit 0.4·fnc = 425.6 Hz. Sa = (28.138e6/28.3e6)·5400 =
+        ' 5369.2 psi; oscillating root stress 2.3·√(SL²+SD²) = 170.1 psi; von Mises 104.3 psi <
+        ' 1.5·20 ksi; shank rating 7252.9 psi.
         ' The material comes from the database through EngineeringHelper, as the site takes it.
         TestAppConfig.Keep()
         Dim cfg = Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625)
@@ -73,8 +74,8 @@ Public Class ThermowellTests
         Dim r As New ThermowellDesignReport(cfg, WaterEnglish(10))
         Assert.True(r.RatingCalculable)
         Near(36.089, r.WakeFrequency)
-        Near(1227.7, r.InstalledNaturalFrequency)
-        Near(491.08, r.ControllingFrequencyLimit)
+        Near(1064.0, r.InstalledNaturalFrequency)
+        Near(425.59, r.ControllingFrequencyLimit)
         Dim p = r.ThermowellRatingProfile.ProfileElements
         Near(170.13, p("Oscillating Stress").Value) : Near(5369.18, p("Oscillating Stress").Limit)
         Assert.EndsWith(" psi", p("Oscillating Stress").ValueString)
@@ -160,17 +161,17 @@ Public Class ThermowellTests
     <Fact>
     Public Sub TheoreticalMaximums_AndSummaryJson()
         ' Sweeping L up from 2.5" in 0.1" steps, the in-line limit 0.4·fnc falls below fs = 36.09 Hz
-        ' at 18.1" (36.07 Hz), so 18.0" is the longest passing well. Sweeping V (0.1 ft/s to 40, then
-        ' 1 ft/s), the oscillating stress first exceeds Sa = 5369 psi at 56 ft/s (5515 psi; 5313 at 55).
+        ' at 16.8" (36.03 Hz), so 16.7" is the longest passing well. Sweeping V (0.1 ft/s to 40, then
+        ' 1 ft/s), the oscillating stress first exceeds Sa = 5369 psi at 55 ft/s (5372 psi; 5169 at 54).
         Dim cfg = Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625)
         cfg.DisplayUnitStandard = UnitStandards.Metric
         ' Entered in Metric, the velocity tiers are 0.1 and 1 m/s: 17.192 m/s (56.4 ft/s) fails and
         ' 16.192 m/s = 53.12 ft/s is kept.
         Dim r As New ThermowellDesignReport(cfg, WaterMetric(10), True, True)
-        Assert.Equal(18.0, CDbl(r.StoredTheoreticalMaxUnsupportedLength.First), 2)
-        Near(45.72, CDbl(r.StoredTheoreticalMaxUnsupportedLength.Second), 0.0001)
+        Assert.Equal(16.7, CDbl(r.StoredTheoreticalMaxUnsupportedLength.First), 2)
+        Near(42.418, CDbl(r.StoredTheoreticalMaxUnsupportedLength.Second), 0.0001)
         Near(53.123, CDbl(r.StoredTheoreticalMaxFluidVelocity.First), 0.0001)
-        Near(55.0, CDbl(New ThermowellDesignReport(Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625), WaterEnglish(10), True, True).StoredTheoreticalMaxFluidVelocity.First), 0.0001)
+        Near(54.0, CDbl(New ThermowellDesignReport(Well(Types.Threaded, Shank.Tapered, 4.5, 0.875, 0.625), WaterEnglish(10), True, True).StoredTheoreticalMaxFluidVelocity.First), 0.0001)
         Assert.Equal(4.5, cfg.InsertionDepth)
         Assert.Equal(10, r.ProcessConfiguration.FluidVelocity / 0.3048, 6)
 
@@ -179,7 +180,7 @@ Public Class ThermowellTests
         Assert.Equal("Pass", json("Status").ToString())
         Assert.Equal(4.5, CDbl(json("Length")))
         Assert.Equal(10.0, CDbl(json("Velocity")))
-        Assert.Equal(18.0, CDbl(json("TheoreticalMaxLength")))
+        Assert.Equal(16.7, CDbl(json("TheoreticalMaxLength")))
         Assert.Equal(53.12, CDbl(json("TheoreticalMaxVelocity")))
     End Sub
 

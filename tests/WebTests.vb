@@ -374,6 +374,17 @@ Public Class WebTests
         Assert.Equal({"a", "c"}, TelerikUtil.GetSelectedValues(list).ToArray())
         Assert.Equal({"b", "c"}, TelerikUtil.GetValues(list, "a").ToArray())
 
+        ' A tool bar with a drop-down: only buttons are qualified, the drop-down's own included.
+        Dim bar As New RadToolBar()
+        Dim sizes As New RadToolBarDropDown With {.Text = "Size"}
+        sizes.Buttons.Add(New RadToolBarButton With {.Value = "20"})
+        bar.Items.Add(New RadToolBarButton With {.Value = "5"})
+        bar.Items.Add(sizes)
+        TelerikUtil.QualifyNumericButtonValueAgainstMax(bar, 10)
+        Assert.Equal({True, True, False}, bar.GetAllItems.Select(Function(i) i.Enabled))
+        TelerikUtil.QualifyNumericButtonValueAgainstMin(bar, 10)
+        Assert.Equal({False, True, True}, bar.GetAllItems.Select(Function(i) i.Enabled))
+
         ' The example page fills its RadMenu from App_Data/Menu.xml through LoadMenuItems.
         Dim page = _site.Send("GET", "Default.aspx").Item2
         Assert.Contains("<li><img src=""common/images/templates/heads/6M.png"" alt="""" />Home</li><li>Engineering<ul>", page)

@@ -877,7 +877,7 @@ Public NotInheritable Class TelerikUtil
 
         ' Resets every button to enabled before comparing, so repeated calls with different limits
         ' do not accumulate.
-        For Each rtbi As RadToolBarButton In rtb.GetAllItems
+        For Each rtbi As RadToolBarButton In rtb.GetAllItems.OfType(Of RadToolBarButton)()
             rtbi.Enabled = True
             If IsNumeric(rtbi.Value) Then
                 If CDbl(rtbi.Value) > maximumValue Then rtbi.Enabled = False
@@ -888,7 +888,7 @@ Public NotInheritable Class TelerikUtil
 
     Public Shared Sub QualifyNumericButtonValueAgainstMin(ByRef rtb As RadToolBar, ByVal minimumValue As Double)
 
-        For Each rtbi As RadToolBarButton In rtb.GetAllItems
+        For Each rtbi As RadToolBarButton In rtb.GetAllItems.OfType(Of RadToolBarButton)()
             rtbi.Enabled = True
             If IsNumeric(rtbi.Value) Then
                 If CDbl(rtbi.Value) < minimumValue Then rtbi.Enabled = False

@@ -502,10 +502,10 @@ Partial Public Class ThermowellDesignReport
         Get
             Dim e As Pair = New Pair()
 
-            ' Straight and tapered shanks use the root diameter as it is. Any other style averages
-            ' the root and tip diameters.
+            ' A straight shank uses the root diameter as it is. Any other style averages the root
+            ' and tip diameters.
             Select Case _thermowell.ShankStyle
-                Case ThermowellDesignConfiguration.ShankStyleTypes.Straight, ThermowellDesignConfiguration.ShankStyleTypes.Tapered
+                Case ThermowellDesignConfiguration.ShankStyleTypes.Straight
                     e.First = RootDiameter.First
                     e.Second = RootDiameter.Second
                 Case Else
@@ -610,8 +610,8 @@ Partial Public Class ThermowellDesignReport
             Dim f As Pair = New Pair()
 
             ' Mass per length is ρ·π(D² − d²)/4, in lb/ft and kg/m. A stepped shank uses the root
-            ' diameter. Other styles use AverageDiameter, which for straight and tapered shanks is
-            ' also the root diameter. For example, ρ = 501.12 lb/ft³, D = 1 in and d = 0.25 in
+            ' diameter. Other styles use AverageDiameter, which for a straight shank is also the
+            ' root diameter. For example, ρ = 501.12 lb/ft³, D = 1 in and d = 0.25 in
             ' give about 2.56 lb/ft.
             Select Case _thermowell.ShankStyle
                 Case ThermowellDesignConfiguration.ShankStyleTypes._Step
